@@ -1,0 +1,54 @@
+Partial Class frmProgram
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents btnInp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnSP As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnUsr As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnAdd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnSub As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnMul As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnDiv As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnAbs As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnInv As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnSqrt As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnExp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnLog As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnSet As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnAnd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnOr As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnNot As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnIf As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnXor As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnTotal As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnLimit As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnTmPro As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnVB As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btnLink As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuLinkPopup As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuLinkCopy As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLinkCut As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuLnkDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPBlkPopup As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuEditControl As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCopyElement As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCutElement As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuCtrlDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents btnPWM As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuRunElement As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuStopElement As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnSelect As System.Windows.Forms.ToolStripButton
+    Friend WithEvents VScrollBar1 As System.Windows.Forms.VScrollBar
+    Friend WithEvents HScrollBar1 As System.Windows.Forms.HScrollBar
+    Friend WithEvents btnPaste As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuFormPopup As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuPaste As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSaveClose As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,6 @@
+Partial Class DataSetDisplayLoopParameters
+    Partial Class dtLoopParametersDataTable
+
+    End Class
+
+End Class
