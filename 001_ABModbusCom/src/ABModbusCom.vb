@@ -1031,7 +1031,7 @@ Public Class ABModbusCom
             bRxCRC = objCRC.CRC
 
             If bRxCRC Is CRC Then
-                RxMsg = Encoding.Unicode.GetString(bRxData, 4, bRxData.Length - 5)
+                RxMsg = System.Text.Encoding.Unicode.GetString(bRxData, 4, bRxData.Length - 5)
             Else
                 Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, mModName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & ": Port = " & mSerialCom.PortName & ", ID = " & DeviceID.ToString _
                  & ",  checksum error.")
@@ -1071,7 +1071,7 @@ Public Class ABModbusCom
         ReDim aCmd(Msg.Length)
 
         ' aCmd is one byte longer than Msg, and the loop below stops before that spare last byte.
-        Encoding.ASCII.GetBytes(Msg.ToCharArray, 0, Msg.Length, aCmd, 0)
+        System.Text.Encoding.ASCII.GetBytes(Msg.ToCharArray, 0, Msg.Length, aCmd, 0)
 
         'write out the data
         Try

@@ -12,11 +12,29 @@ Public Class JalbeLia
 
 	Public Enum LogTargets
 		NONE = 0 '// Empty set 
-		FILE = 1 '// Log to File 
-		DATABASE = 2 '// Log to Database 
+		File = 1 '// Log to File 
+		Database = 2 '// Log to Database 
 		SERVER_EVENT_LOG = 4 '// Log to Server Event log 
 		CONSOLE = 8 '// Log to CONSOLE 
-		ALL = 255		'Log everywhere
+		All = 255		'Log everywhere
+		' Names the other parts use: files, event and application logs, "both" and message boxes write the file.
+		Both = File
+		EventLog = File
+		LogFile = File
+		Log_file = File
+		LOGTOAPPLICATION = File
+		eLogFile = File
+		MsgBox = File
+		Application = File
+		ERR_FLE = File
+		elFileOnly = File
+		FileOnly = File
+		WindowsEventLog = File
+		SystemLog = File
+		ErrorDB = Database
+		db = Database
+		ltDevelopment = CONSOLE
+		Debug = CONSOLE
 	End Enum
 	Public Enum LogType
 		NONE = 0	 '// Empty set 
@@ -24,9 +42,35 @@ Public Class JalbeLia
 		ERR = 2	  '// Error 
 		WARNING = 4	 '// Warning 
 		INFO = 8	 '// Information 
-		DEBUG = 16	' Debug 
+		Debug = 16	' Debug 
 		OTHER = &H20S 'Other 
 		ALL = &HFFS	'Everything 
+		' Names the other parts use, each the closest level above.
+		[Error] = ERR
+		ErrorOccur = ERR
+		ErrMsgBox = ERR
+		Errs = ERR
+		LogError = ERR
+		eError = ERR
+		DetailedError = ERR
+		ltError = ERR
+		Errors = ERR
+		ERR_MSG = ERR
+		elError = ERR
+		ErrorMsg = ERR
+		ErrorLog = ERR
+		ErrorConditions = ERR
+		Exception = ERR
+		Severe = CRITICAL
+		AuditWarnings = WARNING
+		Informational = INFO
+		INFO_ = INFO
+		InformationLog = INFO
+		Message = INFO
+		WindowsEventLog = INFO
+		Detailed = Debug
+		Bug = Debug
+		LogTroubleShoot = Debug
 	End Enum
 
 	Public Property FilterLevel() As LogType

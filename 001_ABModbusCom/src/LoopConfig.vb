@@ -3,15 +3,23 @@ Option Explicit On
 Imports System.Xml
 Imports System.Reflection
 
-Friend Class LoopConfig
+Public Class LoopConfig
     'Defines Internal File parameters
     Private mModName As String = "LoopConfig"
     Private sControlModes As String
     Private sFileName As String
 
     Private mProcName As String = vbNullString
+    Private mLogger As JalbeLia.JalbeLia
+
 
 #Region "Properties"
+
+    Public WriteOnly Property LogFile() As JalbeLia.JalbeLia
+        Set(ByVal Value As JalbeLia.JalbeLia)
+            mLogger = Value
+        End Set
+    End Property
 
     Public Property FileName() As String
         Get
