@@ -8,11 +8,11 @@ using System.Collections;
 using System.Threading;
 using System.Windows.Forms;
 
-using JalbeLia;
 #endregion
 
 namespace DbSetup
 {
+    using JalbeLia;
     public partial class DatabaseSetup
     {
         /// <summary>

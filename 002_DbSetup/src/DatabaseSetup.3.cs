@@ -419,12 +419,11 @@ namespace DbSetup
                         i = 0;
                         foreach (Batch batch in arrayList)
                         {
-                            // The empty literal '' fills the seventh column with an empty string
-                            // for every batch. DataLogInterval is the only parameter, at index i.
+                            // DataLogInterval is the only parameter, at index i.
                             sqlstr = "INSERT INTO " + table + " VALUES ( '" +
                             EscapeSqlText(batch.BatchName) + "' , '" + EscapeSqlText(batch.Description) + "' , '" + batch.RecipeID +
                             "', @DataLogInterval" + i.ToString() + " ,'" + EscapeSqlText(batch.Owner) + "' , '" + batch.DateTime +
-                            "' , '' , '" + batch.DisplayDecimalHours + "' , '" + batch.FolderID + "') ";
+                            "' , '" + batch.DisplayDecimalHours + "' , '" + batch.FolderID + "') ";
                             sqlcomm.CommandText = sqlstr;
                             sqlcomm.Parameters.Add(new System.Data.SqlClient.SqlParameter("@DataLogInterval" + i.ToString(), batch.DataLogInterval));
                             if (batch.DataLogInterval == null)

@@ -1,10 +1,10 @@
 using System;
-using JalbeLia;
 using System.Data;
 using System.Data.SqlClient;
 
 namespace DbSetup
 {
+    using JalbeLia;
     public partial class DatabaseSetup
     {
 		#region pblic Methods

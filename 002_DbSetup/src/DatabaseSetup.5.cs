@@ -420,16 +420,16 @@ namespace DbSetup
                         while (myReader.Read())
                         {
                             BatchView view = new BatchView();
-                            // BatchView takes its four ids from ordinals 0 to 3 and, in the recipe
-                            // database only, RecipeID from 4. No row id comes first here, unlike
-                            // most of the other tables.
-                            view.ProgramID = myReader.GetDecimal(0);
-                            view.SynopticID = myReader.GetDecimal(1);
-                            view.TrendID = myReader.GetDecimal(2);
-                            view.AlarmID = myReader.GetDecimal(3);
+                            // BatchViewID comes first, then the four ids and, in the recipe
+                            // database only, RecipeID from 5.
+                            view.BatchViewID = myReader.GetDecimal(0);
+                            view.ProgramID = myReader.GetDecimal(1);
+                            view.SynopticID = myReader.GetDecimal(2);
+                            view.TrendID = myReader.GetDecimal(3);
+                            view.AlarmID = myReader.GetDecimal(4);
                             if (databaseName == recipeDatabase)
                             {
-                                view.RecipeID = myReader.GetDecimal(4);
+                                view.RecipeID = myReader.GetDecimal(5);
                             }
                             al.Add(view);
                         }

@@ -3,10 +3,10 @@ using System.Data;
 using System.Diagnostics;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using JalbeLia;
 
 namespace DbSetup
 {
+    using JalbeLia;
     public partial class DatabaseSetup
     {
         /// <summary>
@@ -391,6 +391,7 @@ namespace DbSetup
                             {
                                 dr[1] = rbObj.BatchName;
                                 dr[2] = rbObj.Running;
+                                sqlInformation.NumberofRowsEffected += dAdapter.Update(tableObj);
 
                             }
                         }
@@ -399,17 +400,16 @@ namespace DbSetup
                         BatchView bvObj = obj as BatchView;
                         foreach (DataRow dr in tableObj.Rows)
                         {
-                            // BatchView rows are matched on ProgramID, so the first column of this
-                            // table must hold the program ID.
-                            if ((decimal)dr[0] == bvObj.ProgramID)
+                            if ((decimal)dr[0] == bvObj.BatchViewID)
                             {
-                                dr[1] = bvObj.SynopticID;
-                                dr[2] = bvObj.TrendID;
-                                dr[3] = bvObj.AlarmID;
+                                dr[1] = bvObj.ProgramID;
+                                dr[2] = bvObj.SynopticID;
+                                dr[3] = bvObj.TrendID;
+                                dr[4] = bvObj.AlarmID;
                                 // RecipeID follows AlarmID, and only in the recipe database.
                                 if (databaseName == recipeDatabase)
                                 {
-                                    dr[4] = bvObj.RecipeID;
+                                    dr[5] = bvObj.RecipeID;
                                 }
                                 sqlInformation.NumberofRowsEffected += dAdapter.Update(tableObj);
                             }
@@ -502,10 +502,9 @@ namespace DbSetup
                             // The first column holds the EFTID.
                             if ((decimal)dr[0] == tArray.EFTID)
                             {
-                                dr[1] = tArray.EFTID;
-                                dr[2] = tArray.StartTime;
-                                dr[3] = tArray.EndTime;
-                                dr[4] = tArray.Assumed;
+                                dr[1] = tArray.StartTime;
+                                dr[2] = tArray.EndTime;
+                                dr[3] = tArray.Assumed;
                                 sqlInformation.NumberofRowsEffected += dAdapter.Update(tableObj);
                             }
                         }

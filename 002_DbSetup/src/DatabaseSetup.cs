@@ -9,10 +9,10 @@ using Microsoft.SqlServer.Management.Smo;
 using Microsoft.Win32;
 
 
-using JalbeLia;
 
 namespace DbSetup
 {
+    using JalbeLia;
     public partial class DatabaseSetup
     {
         private const string recipeDatabase = "RecipeDatabase";

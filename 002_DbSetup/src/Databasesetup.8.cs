@@ -6,10 +6,10 @@ using System.IO;
 using System.Windows.Forms;
 using System.Diagnostics;
 
-using JalbeLia;
 
 namespace DbSetup
 {
+    using JalbeLia;
     public partial class DatabaseSetup
     {
         #region DeleteDb
@@ -534,9 +534,9 @@ namespace DbSetup
             catch (SqlException sqlex)
             {
                 //Check whether the directory and the given database exists
-                if (Directory.Exists("C:\\MellaVia\\Database\\") == false)
+                if (Directory.Exists("/MellaVia/Database/") == false)
                 {
-                    Directory.CreateDirectory("C:\\MellaVia\\Database\\");
+                    Directory.CreateDirectory("/MellaVia/Database/");
 
                     eventLogger.LogEvent(JalbeLia.LogType.Debug, JalbeLia.LogTargets.File, " " + sTrace.GetFrame(1).GetMethod() + " Databasesetup.TroubleshootDb Directory c:\\MellaVia\\Database created Database Name is " + databaseName + " Type is " + type + " -  " + sqlex.ToString());
                     sqlInformation = CreateDb(databaseName, type);
@@ -554,7 +554,7 @@ namespace DbSetup
                 {
                     // The directory exists but the .mdf does not, so the file was removed while
                     // the server may still list the database.
-                    if (File.Exists("C:\\MellaVia\\Database\\" + databaseName + ".mdf") == false)
+                    if (File.Exists("/MellaVia/Database/" + databaseName + ".mdf") == false)
                     {
                         if (type == "Batch" || type == "batch")
                         {

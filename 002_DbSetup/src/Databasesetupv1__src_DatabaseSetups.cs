@@ -2,11 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Data.SqlClient;
 using System.Reflection;
-using NbsEquipmentHandler.NbsEquipmentException;
-using NbsEquipmentHandler.NbsEquipment.Recipe;
 
-using NbsEquipmentHandler.NbsEquipment;
-using NbsEquipmentHandler.NbsEquipment.Recipe.UserUnitConversion;
 using System.Threading;
 using Microsoft.SqlServer.Management.Smo;
 
@@ -202,16 +198,13 @@ namespace DbSetup
                         if (databaseName == recipeDatabase)
                         {
                             query = "INSERT INTO " + table + " VALUES ( '" + SqlText(alarm.LoopID) + "' , '" + SqlText(alarm.Type) +
-                                "' , @LoLoLim , @LoLim ,@HiLim , @HiHiLim , '" + SqlText(alarm.LoShutDownList) +
+                                "' , @LoLoLim , @LoLim ,@HiHiLim , @HiLim , '" + SqlText(alarm.LoShutDownList) +
                                 "' , '" + SqlText(alarm.HiShutDownList) + "' , '" + SqlText(alarm.Priority) + "' , '"
                                 + SqlText(alarm.Enable) + "' , '" + SqlText(alarm.Audible) + "' , '" + SqlText(alarm.UserName) + "','" + SqlText(alarm.RecipeID) + "') ";
                             cmd.CommandText = query;
 
                             // These are added in the order LoLo, Lo, HiHi, Hi, and the null checks
-                            // below use that order: index 2 is HiHiLim and index 3 is HiLim. The
-                            // VALUES text lists @HiLim before @HiHiLim, but binding is by name, so
-                            // that difference does not matter. Only the Add order decides the
-                            // indices.
+                            // below use that order: index 2 is HiHiLim and index 3 is HiLim.
                             cmd.Parameters.Add(new SqlParameter("@LoLoLim", alarm.LoLoLim));
                             cmd.Parameters.Add(new SqlParameter("@LoLim", alarm.LoLim));
                             cmd.Parameters.Add(new SqlParameter("@HiHiLim", alarm.HiHiLim));
@@ -230,7 +223,7 @@ namespace DbSetup
                         else
                         {
                             query = "INSERT INTO " + table + " VALUES ( '" + SqlText(alarm.LoopID) + "' , '" + SqlText(alarm.Type) +
-                                "' , @LoLoLim , @LoLim ,@HiLim , @HiHiLim , '" + SqlText(alarm.LoShutDownList) +
+                                "' , @LoLoLim , @LoLim ,@HiHiLim , @HiLim , '" + SqlText(alarm.LoShutDownList) +
                                 "' , '" + SqlText(alarm.HiShutDownList) + "' , '" + SqlText(alarm.Priority) + "' , '"
                                 + SqlText(alarm.Enable) + "' , '" + SqlText(alarm.Audible) + "' , '" + SqlText(alarm.UserName) + "') ";
                             cmd.CommandText = query;
