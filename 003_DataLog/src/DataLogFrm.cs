@@ -7,11 +7,11 @@ using System.Threading;
 using System.Windows.Forms;
 using DbSetup;
 using Microsoft.VisualBasic;
-using JalbeLia;
 using System.Linq;
 
 namespace DataLog
 {
+    using JalbeLia;
     public partial class DataLogFrm : Form
     {
         string databaseName;
@@ -725,7 +725,7 @@ namespace DataLog
         /// Reverse of DatalogDisplayEFT: reads text in timeFmt back into a calendar time. Starts
         /// from startTimeEFT, so a failure in the elapsed formats returns the batch start.
         /// </summary>
-        public DateTime DatalogDisplayCalendar(string Timevalue, DataLogFrm.TimeFormat timeFmt, bool success)
+        public DateTime DatalogDisplayCalendar(string Timevalue, DataLogFrm.TimeFormat timeFmt, ref bool success)
         {
             var retVal = startTimeEFT;
             try

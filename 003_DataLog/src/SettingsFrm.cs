@@ -2,11 +2,11 @@ using System;
 using System.Data;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
-using JalbeLia;
 using DbSetup;
 
 namespace DataLog
 {
+    using JalbeLia;
     public partial class SettingsFrm : Form
     {
         /// <summary>
@@ -191,7 +191,7 @@ namespace DataLog
                 switch (datalogForm.timeFrmt)
                 {
                     case DataLogFrm.TimeFormat.HHMMSS:
-                        newStartTime = datalogForm.DatalogDisplayCalendar(textBoxStartTime.Text, DataLogFrm.TimeFormat.HHMMSS, validTime);
+                        newStartTime = datalogForm.DatalogDisplayCalendar(textBoxStartTime.Text, DataLogFrm.TimeFormat.HHMMSS, ref validTime);
                         if(validTime==false)
                         {
                             Interaction.MsgBox("Please enter a valid HH:MM:SS Time", MsgBoxStyle.OkOnly, "Settings");
@@ -206,7 +206,7 @@ namespace DataLog
                         }
                         break;
                     case DataLogFrm.TimeFormat.DecimalHRS:
-                        newStartTime = datalogForm.DatalogDisplayCalendar(textBoxStartTime.Text, DataLogFrm.TimeFormat.DecimalHRS, validTime);
+                        newStartTime = datalogForm.DatalogDisplayCalendar(textBoxStartTime.Text, DataLogFrm.TimeFormat.DecimalHRS, ref validTime);
                         if (validTime == false)
                         {
                             Interaction.MsgBox("Please enter a valid Decimal Hours Time", MsgBoxStyle.OkOnly, "Settings");
@@ -221,7 +221,7 @@ namespace DataLog
                         }
                         break;
                     case DataLogFrm.TimeFormat.CalendarTime:
-                        newStartTime = datalogForm.DatalogDisplayCalendar(textBoxStartTime.Text, DataLogFrm.TimeFormat.CalendarTime, validTime);
+                        newStartTime = datalogForm.DatalogDisplayCalendar(textBoxStartTime.Text, DataLogFrm.TimeFormat.CalendarTime, ref validTime);
                         if (validTime == false)
                         {
                             Interaction.MsgBox("Please enter a valid Calendar Time", MsgBoxStyle.OkOnly, "Settings");
@@ -260,7 +260,7 @@ namespace DataLog
                 switch (datalogForm.timeFrmt)
                 {
                     case DataLogFrm.TimeFormat.HHMMSS:
-                        newEndTime = datalogForm.DatalogDisplayCalendar(textBoxEndTime.Text, DataLogFrm.TimeFormat.HHMMSS, validTime);
+                        newEndTime = datalogForm.DatalogDisplayCalendar(textBoxEndTime.Text, DataLogFrm.TimeFormat.HHMMSS, ref validTime);
                         if (validTime == false)
                         {
                             Interaction.MsgBox("Please enter a valid HH:MM:SS Time", MsgBoxStyle.OkOnly, "Settings");
@@ -275,7 +275,7 @@ namespace DataLog
                         }
                         break;
                     case DataLogFrm.TimeFormat.DecimalHRS:
-                        newEndTime = datalogForm.DatalogDisplayCalendar(textBoxEndTime.Text, DataLogFrm.TimeFormat.DecimalHRS, validTime);
+                        newEndTime = datalogForm.DatalogDisplayCalendar(textBoxEndTime.Text, DataLogFrm.TimeFormat.DecimalHRS, ref validTime);
                         if (validTime == false)
                         {
                             Interaction.MsgBox("Please enter a valid Decimal Hours Time", MsgBoxStyle.OkOnly, "Settings");
@@ -290,7 +290,7 @@ namespace DataLog
                         }
                         break;
                     case DataLogFrm.TimeFormat.CalendarTime:
-                        newEndTime = datalogForm.DatalogDisplayCalendar(textBoxEndTime.Text, DataLogFrm.TimeFormat.CalendarTime, validTime);
+                        newEndTime = datalogForm.DatalogDisplayCalendar(textBoxEndTime.Text, DataLogFrm.TimeFormat.CalendarTime, ref validTime);
                         if (validTime == false)
                         {
                             Interaction.MsgBox("Please enter a valid Calendar Time", MsgBoxStyle.OkOnly, "Settings");
