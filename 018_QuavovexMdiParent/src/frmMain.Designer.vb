@@ -28,12 +28,14 @@ Partial Class frmMain
         Me.mnuBatchNew = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuBatchOpen = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuBatchStop = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuView = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuDataLog = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
         Me.SuspendLayout()
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuRecipe, Me.mnuBatch})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuRecipe, Me.mnuBatch, Me.mnuView})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(800, 24)
@@ -81,6 +83,17 @@ Partial Class frmMain
         Me.mnuBatchStop.Name = "mnuBatchStop"
         Me.mnuBatchStop.Text = "&Stop"
         '
+        'mnuView
+        '
+        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog})
+        Me.mnuView.Name = "mnuView"
+        Me.mnuView.Text = "&View"
+        '
+        'mnuDataLog
+        '
+        Me.mnuDataLog.Name = "mnuDataLog"
+        Me.mnuDataLog.Text = "&DataLog"
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -106,4 +119,6 @@ Partial Class frmMain
     Friend WithEvents mnuBatchNew As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuBatchOpen As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuBatchStop As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuDataLog As System.Windows.Forms.ToolStripMenuItem
 End Class

@@ -16,6 +16,7 @@ Public Class frmMain
     Private msDBName As String = ""
     Private msDBType As String = ""
     Private moBatch As Batch
+    Private WithEvents moDataLog As DataLog.DataLogFrm
     ' The current-status table of each running batch, by batch name.
     Private moCurrStat As New Dictionary(Of String, DataTable)
 
@@ -173,6 +174,18 @@ Public Class frmMain
         Return ""
     End Function
 
+    ''' <summary>Opens the DataLog of the open batch as a child window.</summary>
+    Public Sub ShowDataLog()
+        If msDBType <> "Batch" Then Exit Sub
+        If moDataLog Is Nothing Then
+            moDataLog = New DataLog.DataLogFrm(msDBName, moCurrStat.ContainsKey(msDBName), moBatch.DisplayDecimalHours, _
+                "Batch", moErrLog, System.Globalization.CultureInfo.CurrentCulture)
+            moDataLog.MdiParent = Me
+        End If
+        moDataLog.Show()
+        moDataLog.Activate()
+    End Sub
+
     ' A running batch gets its current-status table.
     Private Sub StartBatch(ByVal BatchName As String)
         If moCurrStat.ContainsKey(BatchName) Then Exit Sub
@@ -271,6 +284,22 @@ Public Class frmMain
 
     Private Sub mnuBatchStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuBatchStop.Click
         If MsgBox("Stop the batch '" & msDBName & "'?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question) = MsgBoxResult.Yes Then Report(StopBatch())
+    End Sub
+
+    Private Sub mnuView_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView.DropDownOpening
+        mnuDataLog.Enabled = msDBType = "Batch"
+    End Sub
+
+    Private Sub mnuDataLog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDataLog.Click
+        ShowDataLog()
+    End Sub
+
+#End Region
+
+#Region " Child screens "
+
+    Private Sub moDataLog_ParentNotify(ByVal Sender As Object, ByVal e As DataLog.ChildFormEventArgs) Handles moDataLog.ParentNotify
+        If e.Text = "DataLogFrm Closing" Then moDataLog = Nothing
     End Sub
 
 #End Region
