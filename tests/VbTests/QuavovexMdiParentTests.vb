@@ -1,0 +1,87 @@
+Imports DbSetup
+
+' The main window's jobs against the SQL Server stand-in (stubs/start). Each test uses new
+' names, because the recipe database and the batch databases stay on the server.
+Public Class QuavovexMdiParentTests
+    Private ReadOnly msTag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+    Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "MdiParentTests.log", "Test log "))
+
+    Private Function StartMain() As QuavovexMdiParent.frmMain
+        Dim frm As New QuavovexMdiParent.frmMain
+        Assert.Equal("", frm.StartUp())
+        Return frm
+    End Function
+
+    ' A recipe with one loop, made through the main window.
+    Private Function MakeRecipe(ByVal frm As QuavovexMdiParent.frmMain) As Recipe
+        Assert.Equal("", frm.NewRecipe("R" & msTag))
+        Dim oRecipe As Recipe = frm.FindRecipe("R" & msTag)
+        Dim oLoop As New Loops
+        oLoop.AliasName = "Temperature"
+        oLoop.RecipeID = oRecipe.RecipeID
+        Assert.Equal(SqlInformation.SqlExceptionType.Success, moDB.AddDb(oLoop, "RecipeDatabase", "Loops").SqlError)
+        Return oRecipe
+    End Function
+
+    Private Function Rows(ByVal DBName As String, ByVal Table As String) As ArrayList
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, DBName, Table)
+        Return arl
+    End Function
+
+    <Fact>
+    Public Sub NewRecipeIsStoredInTheRecipeDatabase()
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        Assert.Equal("", frm.NewRecipe("R" & msTag))
+        Assert.Contains(Rows("RecipeDatabase", "Recipe").Cast(Of Recipe), Function(r) r.RecipeName = "R" & msTag)
+        Assert.Equal("Bioreactor - Recipe: R" & msTag, frm.Text)
+    End Sub
+
+    <Fact>
+    Public Sub DeletedRecipeTakesItsRowsAlong()
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        Dim oRecipe As Recipe = MakeRecipe(frm)
+        Assert.Equal("", frm.DeleteRecipe(oRecipe.RecipeName))
+        Assert.Null(frm.FindRecipe(oRecipe.RecipeName))
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, oRecipe.RecipeID, "RecipeDatabase", "Loops")
+        Assert.Empty(arl)
+    End Sub
+
+    <Fact>
+    Public Sub NewBatchGetsTheRecipesRowsAndRuns()
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        Dim oRecipe As Recipe = MakeRecipe(frm)
+        Assert.Equal("", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
+
+        Dim oLoop As Loops = Assert.Single(Rows("B" & msTag, "Loops").Cast(Of Loops))
+        Assert.Equal("Temperature", oLoop.AliasName)
+        Dim oBatch As Batch = frm.FindBatch("B" & msTag)
+        Assert.Equal(oRecipe.RecipeID, oBatch.RecipeID)
+        Assert.Contains(Rows("RecipeDatabase", "RunningBatches").Cast(Of RunningBatches), Function(r) r.BatchID = oBatch.BatchID And r.Running)
+        Assert.Equal(#1/1/1753#, Assert.Single(Rows("B" & msTag, "EFT").Cast(Of EFT)).EndTime)
+        Assert.True(frm.FindRecipe(oRecipe.RecipeName).UsedInBatch)
+        Assert.Equal("Bioreactor - Batch: B" & msTag, frm.Text)
+    End Sub
+
+    <Fact>
+    Public Sub StoppedBatchHasItsEFTEndTime()
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        Dim oRecipe As Recipe = MakeRecipe(frm)
+        Assert.Equal("", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
+        Assert.Equal("", frm.StopBatch())
+
+        Assert.True(Assert.Single(Rows("B" & msTag, "EFT").Cast(Of EFT)).EndTime > Now.AddMinutes(-5))
+        Assert.Contains(Rows("RecipeDatabase", "RunningBatches").Cast(Of RunningBatches), Function(r) r.BatchName = "B" & msTag And Not r.Running)
+        Assert.NotEqual("", frm.StopBatch())
+    End Sub
+
+    <Fact>
+    Public Sub BatchNameThatExistsIsRefused()
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        Dim oRecipe As Recipe = MakeRecipe(frm)
+        Assert.Equal("", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
+        Assert.Equal("A batch named 'B" & msTag & "' exists already.", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
+        Assert.Single(Rows("RecipeDatabase", "Batch").Cast(Of Batch), Function(b) b.BatchName = "B" & msTag)
+    End Sub
+End Class
