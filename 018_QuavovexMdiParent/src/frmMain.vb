@@ -170,6 +170,7 @@ Public Class frmMain
         Next
 
         moCurrStat.Remove(msDBName)
+        If moDataLog IsNot Nothing Then moDataLog.BatchRunning = False
         ShowTitle()
         Return ""
     End Function
@@ -274,7 +275,7 @@ Public Class frmMain
 
     Private Sub mnuBatchNew_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim sRecipe As String = CType(sender, ToolStripItem).Text
-        Dim sName As String = InputBox("Name of the new batch from recipe '" & sRecipe & "':", "New Batch").Trim
+        Dim sName As String = InputBox("Name of the new batch:", "New Batch from " & sRecipe).Trim
         If sName <> "" Then Report(NewBatch(sName, sRecipe))
     End Sub
 
