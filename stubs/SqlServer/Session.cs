@@ -248,7 +248,10 @@ namespace SqlServerStandIn
                 var parameters = new List<NpgsqlParameter>();
                 for (int i = 2; i < values.Count; i++)
                     parameters.Add(Parameter(values[i].Key, values[i].Value, types[i]));
+                // As in SQL Server, SET options changed inside sp_executesql last only until it returns.
+                bool savedNoCount = noCount, savedFmtOnly = fmtOnly, savedBrowse = browse;
                 ok = Execute(Convert.ToString(values[0].Value), parameters, t, true);
+                noCount = savedNoCount; fmtOnly = savedFmtOnly; browse = savedBrowse;
                 t.ReturnStatus(ok ? 0 : 1);
             }
             t.Done(0xFE, (ushort)(ok ? 0 : Tokens.DoneError), 0, 0);
@@ -278,8 +281,16 @@ namespace SqlServerStandIn
             if (Environment.GetEnvironmentVariable("SQLSERVER_STANDIN_TRACE") != null) Console.Error.WriteLine((rpc ? "rpc: " : "batch: ") + sql);
             List<Tok> toks = Lexer.Lex(sql);
             var spelling = new Dictionary<string, string>();
-            foreach (Tok k in toks)
-                if (k.IsIdent && !spelling.ContainsKey(k.V.ToLowerInvariant())) spelling[k.V.ToLowerInvariant()] = k.V;
+            var sig = Lexer.Sig(toks);
+            for (int i = 0; i < sig.Count; i++)
+            {
+                Tok k = sig[i];
+                if (!k.IsIdent) continue;
+                string lower = k.V.ToLowerInvariant();
+                // A function call without an alias gives SQL Server's nameless column.
+                if (k.K == T.Word && i + 1 < sig.Count && sig[i + 1].IsSym("(") && !spelling.ContainsKey(lower)) spelling[lower] = "";
+                else if (!spelling.ContainsKey(lower) || (spelling[lower] == "" && i > 0 && sig[i - 1].Is("AS"))) spelling[lower] = k.V;
+            }
             foreach (List<Tok> statement in Lexer.Split(toks))
             {
                 try
