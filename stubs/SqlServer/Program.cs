@@ -34,7 +34,9 @@ namespace SqlServerStandIn
                 while (true)
                 {
                     var from = new IPEndPoint(IPAddress.Any, 0);
-                    byte[] request = udp.Receive(ref from);
+                    byte[] request;
+                    try { request = udp.Receive(ref from); }
+                    catch (SocketException) { continue; }
                     if (request.Length == 0 || (request[0] != 0x03 && request[0] != 0x04))
                         continue;
                     string instance = request[0] == 0x04 ? Encoding.ASCII.GetString(request, 1, request.Length - 1).TrimEnd('\0') : "SQLEXPRESS";
