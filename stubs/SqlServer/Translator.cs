@@ -145,7 +145,7 @@ namespace SqlServerStandIn
             Tok first = cur.First(x => x.K != T.Space);
             string f = first.V != null ? first.V.ToUpperInvariant() : "";
             string k = t.V.ToUpperInvariant();
-            if ((prev.Is("ON") && (k == "DELETE" || k == "UPDATE")) || prev.Is("UNION") || prev.Is("ALL") || prev.Is("EXCEPT") || prev.Is("INTERSECT")) return false;
+            if ((prev.Is("ON") && (k == "DELETE" || k == "UPDATE") && (f == "CREATE" || f == "ALTER")) || prev.Is("UNION") || prev.Is("ALL") || prev.Is("EXCEPT") || prev.Is("INTERSECT")) return false;
             if (k == "SELECT" && f == "INSERT" && !cur.Any(x => x.Is("VALUES"))) return false;
             if (k == "SET" && (f == "UPDATE" || f == "ALTER") && !cur.Any(x => x.Is("SET"))) return false;
             if (k == "SET" && f == "SET" && cur.Count(x => x.K != T.Space) == 1) return false;
