@@ -51,7 +51,7 @@ namespace SqlServerStandIn
         static string Spell(string name, Dictionary<string, string> spelling)
         {
             string s;
-            return spelling.TryGetValue(name, out s) && s != "" ? s : name;
+            return spelling.TryGetValue(name, out s) ? s : name;
         }
     }
 }

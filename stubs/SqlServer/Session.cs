@@ -31,6 +31,7 @@ namespace SqlServerStandIn
         string loginDatabase = "master", database = "master", user = "";
         NpgsqlConnection pg;
         bool noCount, fmtOnly, browse;
+        readonly HashSet<string> nameless = new HashSet<string>();
         readonly Dictionary<uint, Dictionary<int, BaseColumn>> declared = new Dictionary<uint, Dictionary<int, BaseColumn>>();
 
         public Session(TcpClient c, string pgConnection) { client = c; pgBase = pgConnection; }
@@ -281,16 +282,20 @@ namespace SqlServerStandIn
             if (Environment.GetEnvironmentVariable("SQLSERVER_STANDIN_TRACE") != null) Console.Error.WriteLine((rpc ? "rpc: " : "batch: ") + sql);
             List<Tok> toks = Lexer.Lex(sql);
             var spelling = new Dictionary<string, string>();
+            nameless.Clear();
+            var aliases = new HashSet<string>();
             var sig = Lexer.Sig(toks);
             for (int i = 0; i < sig.Count; i++)
             {
                 Tok k = sig[i];
                 if (!k.IsIdent) continue;
                 string lower = k.V.ToLowerInvariant();
+                if (!spelling.ContainsKey(lower)) spelling[lower] = k.V;
+                if (i > 0 && sig[i - 1].Is("AS")) aliases.Add(lower);
                 // A function call without an alias gives SQL Server's nameless column.
-                if (k.K == T.Word && i + 1 < sig.Count && sig[i + 1].IsSym("(") && !spelling.ContainsKey(lower)) spelling[lower] = "";
-                else if (!spelling.ContainsKey(lower) || (spelling[lower] == "" && i > 0 && sig[i - 1].Is("AS"))) spelling[lower] = k.V;
+                else if (k.K == T.Word && i + 1 < sig.Count && sig[i + 1].IsSym("(")) nameless.Add(lower);
             }
+            nameless.ExceptWith(aliases);
             foreach (List<Tok> statement in Lexer.Split(toks))
             {
                 try
@@ -448,7 +453,8 @@ namespace SqlServerStandIn
                         else
                         {
                             string s;
-                            if (spelling.TryGetValue(c.Name, out s)) c.Name = s;
+                            if (oid == 0 && nameless.Contains(c.Name)) c.Name = "";
+                            else if (spelling.TryGetValue(c.Name, out s)) c.Name = s;
                             if (oid != 0 && att > 0) c.BaseName = baseName;
                         }
                         Fit(c, rows, i);
@@ -571,7 +577,7 @@ namespace SqlServerStandIn
             if (identity)
             {
                 string seq = Translate.Quote(table + "_" + name + "_seq");
-                before.Append("CREATE SEQUENCE " + seq + " START " + start + " INCREMENT " + increment + " MINVALUE " + (start.StartsWith("-") ? start : "1") + ";");
+                before.Append("CREATE SEQUENCE IF NOT EXISTS " + seq + " START " + start + " INCREMENT " + increment + " MINVALUE " + (start.StartsWith("-") ? start : "1") + ";");
                 owned.Append("ALTER SEQUENCE " + seq + " OWNED BY " + Translate.Quote(table) + "." + Translate.Quote(name) + ";");
             }
             comments.Append("COMMENT ON COLUMN " + Translate.Quote(table) + "." + Translate.Quote(name) + " IS " + Translate.Literal(name) + ";");
