@@ -279,6 +279,7 @@ namespace SqlServerStandIn
         /// <summary>Runs every statement of the batch; false when one failed (its error is in t).</summary>
         bool Execute(string sql, List<NpgsqlParameter> parameters, Tokens t, bool rpc)
         {
+            bool retried = false;
             if (Environment.GetEnvironmentVariable("SQLSERVER_STANDIN_TRACE") != null) Console.Error.WriteLine((rpc ? "rpc: " : "batch: ") + sql);
             List<Tok> toks = Lexer.Lex(sql);
             var spelling = new Dictionary<string, string>();
@@ -296,11 +297,12 @@ namespace SqlServerStandIn
                 else if (k.K == T.Word && i + 1 < sig.Count && sig[i + 1].IsSym("(")) nameless.Add(lower);
             }
             nameless.ExceptWith(aliases);
-            foreach (List<Tok> statement in Lexer.Split(toks))
+            List<List<Tok>> statements = Lexer.Split(toks);
+            for (int n = 0; n < statements.Count; n++)
             {
                 try
                 {
-                    Statement(statement, parameters, t, rpc, spelling);
+                    Statement(statements[n], parameters, t, rpc, spelling);
                 }
                 catch (SqlServerError e)
                 {
@@ -308,6 +310,14 @@ namespace SqlServerStandIn
                     if (e.Number2 != 0) t.Error(e.Number2, 1, 16, e.Message2);
                     Console.Error.WriteLine("error " + e.Number + ": " + e.Message + "\n  in: " + sql);
                     return false;
+                }
+                catch (NpgsqlException e) when (Broken(e) && n == 0 && !retried)
+                {
+                    // The PostgreSQL connection of this pooled session was ended (its database was dropped and
+                    // made again): a new one takes over before anything of the batch ran.
+                    retried = true;
+                    try { Connect(database); } catch (SqlServerError) { }
+                    n--;
                 }
                 catch (PostgresException e)
                 {
@@ -319,14 +329,19 @@ namespace SqlServerStandIn
                 }
                 catch (NpgsqlException e)
                 {
-                    // The PostgreSQL connection broke (for instance its database was dropped).
                     t.Error(50000, 1, 16, e.Message);
                     Console.Error.WriteLine(e);
-                    try { if (pg.State != System.Data.ConnectionState.Open) Connect(database); } catch (Exception) { }
+                    try { if (Broken(e)) Connect(database); } catch (Exception) { }
                     return false;
                 }
             }
             return true;
+        }
+
+        bool Broken(NpgsqlException e)
+        {
+            var p = e as PostgresException;
+            return (p != null && p.SqlState.StartsWith("57P")) || (p == null && pg.FullState != System.Data.ConnectionState.Open);
         }
 
         void Done(Tokens t, bool rpc, ushort cmd, long count, bool counted)
