@@ -120,6 +120,8 @@ namespace SqlServerStandIn
             user = LoginString(p, 40);
             string db = LoginString(p, 68);
             if (db.Length > 0) loginDatabase = db;
+            if (Environment.GetEnvironmentVariable("SQLSERVER_STANDIN_TRACE") != null)
+                Console.Error.WriteLine("login: user '" + user + "', database '" + loginDatabase + "', packet size " + packetSize);
             var t = new Tokens();
             try
             {
