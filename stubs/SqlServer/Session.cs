@@ -201,7 +201,8 @@ namespace SqlServerStandIn
                         throw new SqlServerError(911, "Database '" + db + "' does not exist. Make sure that the name is entered correctly.");
                 }
             }
-            var c = new NpgsqlConnection(ConnectionString(db, true));
+            // One PostgreSQL connection for the life of the session, as SQL Server has one for each login.
+            var c = new NpgsqlConnection(ConnectionString(db, false));
             c.Open();
             if (pg != null) pg.Dispose();
             pg = c;
@@ -720,7 +721,6 @@ namespace SqlServerStandIn
                 string[] files = DatabaseFiles(m, db);
                 if (files == null)
                     throw new SqlServerError(3701, "Cannot drop the database '" + db + "', because it does not exist or you do not have permission.");
-                NpgsqlConnection.ClearPool(new NpgsqlConnection(ConnectionString(db, true)));
                 using (var cmd = new NpgsqlCommand("DROP DATABASE " + Translate.Quote(PgName(db)) + " WITH (FORCE)", m)) cmd.ExecuteNonQuery();
                 foreach (string f in files) if (File.Exists(f)) File.Delete(f);
             }
