@@ -407,7 +407,6 @@ namespace SqlServerStandIn
                 foreach (var p in parameters)
                     if (sql.IndexOf(p.ParameterName, StringComparison.OrdinalIgnoreCase) >= 0) cmd.Parameters.Add(p.Clone());
                 var results = new List<KeyValuePair<List<Column>, List<object[]>>>();
-                var tables = new List<uint>();
                 var oids = new List<List<KeyValuePair<uint, int>>>();
                 int affected;
                 using (NpgsqlDataReader reader = cmd.ExecuteReader())
@@ -606,7 +605,7 @@ namespace SqlServerStandIn
         {
             int i = 2;
             string table = TableOf(sig, ref i);
-            var rest = sig.GetRange(i, sig.Count - i).Where(x => !x.Is("WITH") || true).ToList();
+            var rest = sig.GetRange(i, sig.Count - i);
             if (rest.Count > 1 && (rest[0].Is("WITH")) && (rest[1].Is("CHECK") || rest[1].Is("NOCHECK"))) rest = rest.Skip(2).ToList();
             if (rest.Count > 0 && rest[0].Is("ADD") && !(rest.Count > 1 && (rest[1].Is("CONSTRAINT") || rest[1].Is("PRIMARY") || rest[1].Is("FOREIGN") || rest[1].Is("UNIQUE"))))
             {
