@@ -1,6 +1,5 @@
 Imports System.Reflection
 Imports System.IO
-Imports ActiproSoftware.SyntaxEditor
 Imports JalbeLia
 Imports System.Threading
 
@@ -218,7 +217,7 @@ Public Class clsScriptEng
     Private Sub InitScriptEng(ByVal Code As String)
         Try
             'Get the temp folder for the script file
-            If Not Directory.Exists("C:\MellaVia\temp") Then Directory.CreateDirectory("C:\MellaVia\temp")
+            If Not Directory.Exists("/MellaVia/temp") Then Directory.CreateDirectory("/MellaVia/temp")
 
 
             'Create Code Compiler object
@@ -236,7 +235,7 @@ Public Class clsScriptEng
             objCompilerParameters.GenerateInMemory = True
             ' False means the compiler's temporary files are not kept after the collection is
             ' cleaned up.
-            objCompilerParameters.TempFiles = New System.CodeDom.Compiler.TempFileCollection("C:\MellaVia\temp", False)  'New temp directory...
+            objCompilerParameters.TempFiles = New System.CodeDom.Compiler.TempFileCollection("/MellaVia/temp", False)  'New temp directory...
 
             'Fetch the enclosing class
             Dim objReader As New StreamReader(msAppPath & "\VBScriptCode.txt")
@@ -287,9 +286,9 @@ Public Class clsScriptEng
         If EditMode Then
             ' Edit-mode builds use their own file, so checking a script in the editor does not
             ' overwrite the file used by program runs.
-            arCodeSource(0) = "C:\MellaVia\temp\editscript.txt"
+            arCodeSource(0) = "/MellaVia/temp/editscript.txt"
         Else
-            arCodeSource(0) = "C:\MellaVia\temp\progscript.txt"
+            arCodeSource(0) = "/MellaVia/temp/progscript.txt"
         End If
 
         'Write setup and user code to file
