@@ -19,20 +19,20 @@ Public Class VBScriptEngineTests
                              New Single() {36.5!}, New Single() {20.0!}, statics, New Single(15) {}, "Batch1"}
     End Function
 
-    ' Runs Action on this thread while a timer answers the modal windows it opens: each message box is
-    ' read and closed, and OnForm is handed every other form that shows.
+    ' Runs Action on this thread while a timer answers the modal windows it opens on this thread: each
+    ' message box is read and closed, and OnForm is handed the script editor.
     Private Shared Function WithDialogs(ByVal Action As Action, Optional ByVal OnForm As Action(Of Form) = Nothing) As List(Of String)
         Dim messages As New List(Of String)
         Dim handled As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If Not f.Visible OrElse handled.Contains(f) Then Continue For
+                                       If f.InvokeRequired OrElse Not f.Visible OrElse handled.Contains(f) Then Continue For
                                        If f.GetType().Name = "MessageBoxForm" Then
                                            messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                                            handled.Add(f)
                                            f.Close()
-                                       ElseIf OnForm IsNot Nothing Then
+                                       ElseIf TypeOf f Is VBScriptEngine.frmVBEdit AndAlso OnForm IsNot Nothing Then
                                            handled.Add(f)
                                            OnForm(f)
                                        End If
