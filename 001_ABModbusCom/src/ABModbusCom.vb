@@ -496,7 +496,7 @@ Public Class ABModbusCom
                 ' This is the folder of this library, while DefinedControlModes uses the entry
                 ' executable's folder. The two can differ.
                 strFileName = System.Reflection.Assembly.GetExecutingAssembly.Location.ToString
-                strFileName = strFileName.Remove(strFileName.LastIndexOf("\"), strFileName.Length - strFileName.LastIndexOf("\"))
+                strFileName = System.IO.Path.GetDirectoryName(strFileName)
                 oLoopConfig.FileName = strFileName & "\LoopConfig.xml"
 
                 oLoopConfig.GetLoopNames(lNames)

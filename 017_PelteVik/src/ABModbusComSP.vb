@@ -446,7 +446,7 @@ Public Class ABModbusComSP
                 Dim sPath As String = Reflection.Assembly.GetExecutingAssembly.Location.ToString
                 ' Strips the file name from the assembly path, so LoopConfig.xml is expected in
                 ' the executable's folder.
-                sPath = sPath.Remove(sPath.LastIndexOf("\"), sPath.Length - sPath.LastIndexOf("\"))
+                sPath = System.IO.Path.GetDirectoryName(sPath)
                 ConfigFile.FileName = sPath & "\LoopConfig.xml"
 
                 ConfigFile.GetLoopNames(LoopNames)

@@ -1,0 +1,200 @@
+Imports NbsAfsModbus
+
+''' <summary>
+''' The controller drivers against the simulated controllers of stubs/Controllers (started by
+''' stubs/start; the test run needs LD_PRELOAD=/tmp/bioreactor-controllers/tiocm.so, see README).
+''' Each driver has its own port, and controller ID 9 is absent everywhere.
+''' </summary>
+Public Class ControllerDriverTests
+    Implements IClassFixture(Of ControllerDriverTests.PortLock)
+    Private Const RunDir As String = "/tmp/bioreactor-controllers/"
+    Private Const Absent As Integer = 9
+
+    ''' <summary>
+    ''' A serial line carries one conversation at a time, and test runs of one checkout may overlap:
+    ''' these tests wait (at most 2 minutes) until no other run holds the lock, a listener on
+    ''' 127.0.0.1:5029.
+    ''' </summary>
+    Public Class PortLock
+        Implements IDisposable
+        Private ReadOnly mLock As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 5029)
+
+        Public Sub New()
+            Dim deadline = Date.Now.AddMinutes(2)
+            Do
+                Try
+                    mLock.Start()
+                    Return
+                Catch ex As Net.Sockets.SocketException When Date.Now < deadline
+                    Threading.Thread.Sleep(200)
+                End Try
+            Loop
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mLock.Stop()
+        End Sub
+    End Class
+
+    Private Shared Function Toggle(ByVal Current As String, ByVal A As String, ByVal B As String) As String
+        Return If(CSng(Current) = CSng(A), B, A)
+    End Function
+
+    ''' <summary>
+    ''' ABModbusCom reads its control modes from LoopConfig.xml beside the entry program (the OPC
+    ''' server executable in bin/). A test runs in an AppDomain without one, so an empty program is
+    ''' built beside the tests and run in this domain first, which makes it the entry program.
+    ''' </summary>
+    Private Shared Sub RunEntryProgramBesideTests()
+        If Reflection.Assembly.GetEntryAssembly IsNot Nothing Then Return
+        Dim exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EntryProgram.exe")
+        If Not File.Exists(exe) Then
+            Dim options As New CodeDom.Compiler.CompilerParameters With {.GenerateExecutable = True, .OutputAssembly = exe}
+            Dim result = New Microsoft.CSharp.CSharpCodeProvider().CompileAssemblyFromSource(options, "class P { static void Main() { } }")
+            Assert.Empty(result.Errors)
+        End If
+        AppDomain.CurrentDomain.ExecuteAssembly(exe)
+    End Sub
+
+    <Fact>
+    Public Sub ABModbusComReadsWritesAndFindsControllers()
+        RunEntryProgramBesideTests()
+        Dim ab As New ABModbusCom.ABModbusCom(Nothing)
+        ab.PortName = RunDir & "rtu0"
+        Assert.False(ab.SetupPort())
+        Assert.True(ab.Open())
+        Try
+            Assert.False(ab.GetCurrentValues(1))
+            Assert.Equal(62, ab.ReadMsgList.Count)
+            Assert.InRange(CSng(ab.ReadMsgList(0)), 36.0F, 38.0F)
+            Assert.False(ab.GetControllerOutputs(1))
+            Assert.InRange(CSng(ab.ReadMsgList(1)), 40.0F, 60.0F)
+            Assert.False(ab.GetLoopnames(1))
+            Assert.StartsWith("Temp pH DO Agit Air O2 CO2 N2 NA ", ab.ReadMsg)
+            Assert.False(ab.GetUnits(1))
+            Assert.Equal({"C", "pH", "%", "RPM", "SLPM", "NA"}, {0, 1, 2, 3, 4, 8}.Select(Function(i) CStr(ab.ReadMsgList(i))))
+            Assert.False(ab.GetControlModes(1))
+            Assert.Equal({"Auto", "Manual", "Off"}, {0, 3, 8}.Select(Function(i) CStr(ab.ReadMsgList(i))))
+
+            ' The setpoint write goes through the 500/1220 handshake and lands in the SP block.
+            Assert.False(ab.GetSetpoints(1))
+            Dim sp = Toggle(CStr(ab.ReadMsgList(2)), "42.5", "45")
+            Assert.False(ab.UpdateSetpoints(1, 2, sp))
+            Assert.False(ab.GetSetpoints(1))
+            Assert.Equal(CSng(sp), CSng(ab.ReadMsgList(2)))
+
+            Assert.False(ab.GetLock(1))
+            Dim lock = 1 - CInt(ab.ReadMsg)
+            Assert.False(ab.SetLock(1, lock))
+            Threading.Thread.Sleep(250) ' the plug-in's write queue waits this long after each write
+            Assert.False(ab.GetLock(1))
+            Assert.Equal(lock.ToString, ab.ReadMsg)
+
+            ' A search takes a failed GetLoopnames as "no controller at this ID".
+            Assert.True(ab.GetLoopnames(Absent))
+        Finally
+            ab.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AfsModbusInModbusRtuReadsWritesAndFindsControllers()
+        ' Set up the way the OPC server plug-in does.
+        Dim drv As New AfsModbus(Nothing)
+        drv.Protocol = AfsModbus.NbsProtocols.ModbusRTU
+        drv.PortName = RunDir & "rtu1"
+        Assert.False(drv.SetupPort())
+        Assert.True(drv.Open())
+        Try
+            Assert.False(drv.GetCurrentValues(2))
+            Dim pv = drv.ReadMsg.Split(" "c)
+            Assert.Equal(62, pv.Length)
+            Assert.InRange(CSng(pv(0)), 36.0F, 38.0F)
+            Assert.False(drv.GetControllerOutputs(2))
+            Assert.InRange(CSng(drv.ReadMsg.Split(" "c)(0)), 40.0F, 60.0F)
+            Assert.False(drv.GetLoopnames(2))
+            Assert.StartsWith("Temp pH Agit Level Foam Air NA ", drv.ReadMsg)
+            Assert.False(drv.GetUnits(2))
+            Assert.StartsWith("C pH RPM % % SLPM NA ", drv.ReadMsg)
+            Assert.False(drv.GetControlModes(2))
+            Assert.StartsWith("Auto Auto Manual Auto Auto Auto Off ", drv.ReadMsg)
+            Assert.False(drv.GetUnitInfo(2))
+            Assert.Equal({"Unit02", "SIM62", "2.10", "1.05"}, {drv.UnitName, drv.UnitType, drv.MainSoftwareVer, drv.ControlSoftwareVer})
+            Assert.EndsWith("K3 B310CTRL", drv.ReadMsg)
+
+            ' Offsets count loops from 1: offset 2 is the second loop.
+            Assert.False(drv.GetSetpoints(2))
+            Dim sp = Toggle(drv.ReadMsg.Split(" "c)(1), "6.5", "7.5")
+            Assert.False(drv.UpdateSetpoints(2, 2, sp))
+            Assert.False(drv.GetSetpoints(2))
+            Assert.Equal(CSng(sp), CSng(drv.ReadMsg.Split(" "c)(1)))
+
+            Assert.False(drv.GetLock(2))
+            Dim lock = (1 - CInt(drv.ReadMsg)).ToString
+            Assert.False(drv.UpdateLock(2, lock))
+            Assert.False(drv.GetLock(2))
+            Assert.Equal(lock, drv.ReadMsg)
+
+            Assert.True(drv.GetLoopnames(Absent))
+        Finally
+            drv.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AfsModbusInAfsReadsWritesAndFindsControllers()
+        ' Created the way the configuration tool does.
+        Dim drv As New AfsModbus(RunDir & "afs0", "AFS")
+        Assert.True(drv.Open())
+        Try
+            Assert.False(drv.GetCurrentValues(1))
+            Dim pv = drv.ReadMsg.Split(" "c)
+            Assert.Equal(10, pv.Length)
+            Assert.InRange(CSng(pv(0)), 36.0F, 38.0F)
+            Assert.False(drv.GetControllerOutputs(1))
+            Assert.InRange(CSng(drv.ReadMsg.Split(" "c)(0)), 40.0F, 60.0F)
+            ' The search: loop names, of which the second is not "none".
+            Assert.False(drv.GetLoopnames(1))
+            Assert.Equal({"Temp", "pH", "DO", "Agit", "Air", "O2", "NoLp7"}, drv.ReadMsgList.Take(7).Cast(Of String))
+            ' Units and modes come in fixed 6-character columns, 7 characters apart.
+            Assert.False(drv.GetUnits(1))
+            Assert.Equal("RPM", drv.ReadMsg.Substring(21, 6).Trim)
+            Assert.False(drv.GetControlModes(1))
+            Assert.Equal("Manual", drv.ReadMsg.Substring(21, 6).Trim)
+            Assert.False(drv.GetUnitInfo(1))
+            Assert.Equal("Unit01", drv.UnitName)
+            Assert.EndsWith("K3 B310CTRL", drv.ReadMsg)
+
+            ' A setpoint goes out in an 81-character "MS" message, field 3 for the third loop.
+            Assert.False(drv.GetSetpoints(1))
+            Dim sp = Toggle(drv.ReadMsg.Split(" "c)(2), "35.5", "30")
+            Assert.False(drv.UpdateSetpoints(1, 3, sp))
+            Assert.False(drv.GetSetpoints(1))
+            Assert.Equal(CSng(sp), CSng(drv.ReadMsg.Split(" "c)(2)))
+
+            Assert.False(drv.GetLock(1))
+            Dim lock = (1 - CInt(drv.ReadMsg)).ToString
+            Assert.False(drv.UpdateLock(1, lock))
+            Assert.False(drv.GetLock(1))
+            Assert.Equal(lock, drv.ReadMsg)
+
+            Assert.True(drv.GetLoopnames(Absent))
+        Finally
+            drv.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TCPModbusSktConnectsAndListsTheControllersLoops()
+        Dim skt As New TCPModbus.clsTCPModbusSkt("Reactor1", 1, "127.0.0.1:5020")
+        Try
+            Assert.True(skt.Connected)
+            Assert.Equal(5020, skt.TCPPort)
+            Assert.Equal({"Temp", "pH", "DO", "Agit", "Air", "O2", "CO2", "N2"}, skt.Controller.Loops.Keys)
+            Assert.Equal(7, skt.Controller.Loops("N2").LoopNum)
+        Finally
+            skt.Dispose()
+        End Try
+    End Sub
+
+End Class
