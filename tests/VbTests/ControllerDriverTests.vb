@@ -2,7 +2,7 @@ Imports NbsAfsModbus
 
 ''' <summary>
 ''' The controller drivers against the simulated controllers of stubs/Controllers (started by
-''' stubs/start; the test run needs LD_PRELOAD=/tmp/bioreactor-controllers/tiocm.so, see README).
+''' stubs/start). The test host gets the pty shim as LD_PRELOAD from controllers.runsettings.
 ''' Each driver has its own port, and controller ID 9 is absent everywhere.
 ''' </summary>
 Public Class ControllerDriverTests
