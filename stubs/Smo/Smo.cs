@@ -24,7 +24,17 @@ namespace Microsoft.SqlServer.Management.Common
             bool opened = false;
             if (connection.State != ConnectionState.Open)
             {
-                connection.Open();
+                // A login that failed just before (the database did not exist yet) leaves the pool of this
+                // connection string refusing new opens for a while; the script's connection starts afresh.
+                SqlConnection.ClearPool(connection);
+                try
+                {
+                    connection.Open();
+                }
+                catch (SqlException ex)
+                {
+                    throw new ConnectionFailureException("Failed to connect to server " + connection.DataSource + ".", ex);
+                }
                 opened = true;
             }
             try
@@ -55,6 +65,11 @@ namespace Microsoft.SqlServer.Management.Common
                     connection.Close();
             }
         }
+    }
+
+    public class ConnectionFailureException : Exception
+    {
+        public ConnectionFailureException(string message, Exception innerException) : base(message, innerException) { }
     }
 
     public class ExecutionFailureException : Exception
