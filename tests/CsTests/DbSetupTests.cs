@@ -44,10 +44,35 @@ namespace CsTests
         internal static void EnsureDatabases(DatabaseSetup db)
         {
             if (created) return;
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(Recipe, "Recipe").SqlError);
+            // Message boxes are closed unanswered: another test run may be making the recipe database at the same time.
+            WithDialogs(() => Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(Recipe, "Recipe").SqlError));
             Drop(BatchDb);
             Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(BatchDb, "Batch").SqlError);
             created = true;
+        }
+
+        /// <summary>
+        /// Runs action on this thread while a timer closes the message boxes it opens, pressing Yes when yes is set;
+        /// returns their texts.
+        /// </summary>
+        internal static List<string> WithDialogs(Action action, bool yes = false)
+        {
+            var messages = new List<string>();
+            var timer = new System.Windows.Forms.Timer { Interval = 200 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (var f in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().ToList())
+                {
+                    if (f.InvokeRequired || !f.Visible || f.GetType().Name != "MessageBoxForm") continue;
+                    messages.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
+                    var button = f.Controls.OfType<System.Windows.Forms.Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "Yes");
+                    if (yes && button != null) button.PerformClick(); else f.Close();
+                }
+            };
+            timer.Start();
+            try { action(); }
+            finally { timer.Dispose(); }
+            return messages;
         }
 
         internal static void Exec(string database, string sql)
@@ -100,6 +125,29 @@ namespace CsTests
             db.GetDb(dataLog, name, "DataLog");
             Assert.Equal(21, dataLog.Columns.Count);
             Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(name, "Batch").SqlError);
+            Drop(name);
+        }
+
+        [Fact]
+        public void TroubleshootDbDeletesABatchWhoseDatabaseFileIsGoneWhenTheUserSaysYes()
+        {
+            string name = "DbSetupTestGone" + Run;
+            Drop(name);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
+            decimal id = 900000 + Environment.TickCount % 90000;
+            db.AddDb(new Batch { BatchName = name, DateTime = new DateTime(2026, 1, 2) }, Recipe, "Batch");
+            db.AddDb(new RunningBatches { BatchID = id, BatchName = name, Running = true }, Recipe, "RunningBatches");
+            System.IO.File.Delete("/MellaVia/Database/" + name + ".mdf");
+            SqlConnection.ClearAllPools(); // as at the next start of the program
+
+            SqlInformation info = null;
+            List<string> messages = WithDialogs(() => info = db.TroubleshootDb(name, "Batch"), yes: true);
+            Assert.Contains(name + ".mdf file has been deleted", Assert.Single(messages));
+            Assert.Equal(SqlInformation.SqlExceptionType.DeletedDatabase, info.SqlError);
+            Assert.DoesNotContain(Read(Recipe, "Batch", "BatchID").Cast<Batch>(), b => b.BatchName == name);
+            Assert.DoesNotContain(Read(Recipe, "RunningBatches", null).Cast<RunningBatches>(), b => b.BatchName == name);
+            // The database itself was dropped, so it can be made again.
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
             Drop(name);
         }
 
