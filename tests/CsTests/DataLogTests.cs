@@ -24,7 +24,7 @@ namespace CsTests
         {
             DbSetupTests.EnsureDatabases(db);
             DbSetupTests.Drop(name);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, DbSetupTests.NoDialog(() => db.CreateDb(name, "Batch")).SqlError);
             DateTime now = DateTime.Now, start = new DateTime(now.Year, now.Month, now.Day, now.Hour, now.Minute, 0).AddHours(-2);
             db.AddDb(new EFT { StartTime = start, EndTime = new DateTime(1753, 1, 1) }, name, "EFT");
             db.AddDb(new Loops { LoopName = "Loop1", AliasName = "Temp" }, name, "Loops");

@@ -47,7 +47,7 @@ namespace CsTests
             // Message boxes are closed unanswered: another test run may be making the recipe database at the same time.
             WithDialogs(() => Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(Recipe, "Recipe").SqlError));
             Drop(BatchDb);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(BatchDb, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.CreateDb(BatchDb, "Batch")).SqlError);
             created = true;
         }
 
@@ -75,6 +75,14 @@ namespace CsTests
             return messages;
         }
 
+        /// <summary>Runs a DbSetup call that should open no message box; one that opens is closed and fails the test.</summary>
+        internal static SqlInformation NoDialog(Func<SqlInformation> call)
+        {
+            SqlInformation info = null;
+            Assert.Empty(WithDialogs(() => info = call()));
+            return info;
+        }
+
         internal static void Exec(string database, string sql)
         {
             using (var con = new SqlConnection(@"Data Source=.\SQLExpress;" + (database == null ? "" : "database=" + database + ";") + "uid = '<user>'; pwd = '<password>';"))
@@ -95,7 +103,7 @@ namespace CsTests
         public void CreateDbAndTroubleshootDbMakeMissingDatabasesAndKeepExistingOnes()
         {
             // The recipe database as the main window checks it at start: there, with its tables and rows.
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(Recipe, "Recipe").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.TroubleshootDb(Recipe, "Recipe")).SqlError);
             var loops = new DataTable();
             Assert.Equal(SqlInformation.SqlExceptionType.Success, db.GetDb(loops, Recipe, "Loops").SqlError);
             Assert.Equal(28, loops.Columns.Count);
@@ -103,9 +111,9 @@ namespace CsTests
             // A missing database of the recipe layout is made by TroubleshootDb; a second call keeps its rows.
             string missing = "DbSetupTestMissing" + Run;
             Drop(missing);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(missing, "Recipe").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.TroubleshootDb(missing, "Recipe")).SqlError);
             Assert.Equal(SqlInformation.SqlExceptionType.Success, db.AddDb(new Recipe { RecipeName = "R1", DateTime = new DateTime(2026, 1, 2) }, missing, "Recipe").SqlError);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(missing, "Recipe").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.TroubleshootDb(missing, "Recipe")).SqlError);
             var recipes = new ArrayList();
             db.GetDb(ref recipes, missing, "Recipe");
             Assert.Equal("R1", ((Recipe)Assert.Single(recipes)).RecipeName);
@@ -114,7 +122,7 @@ namespace CsTests
             // A batch database with all its tables.
             string name = "DbSetupTestCreate" + Run;
             Drop(name);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.CreateDb(name, "Batch")).SqlError);
             foreach (var table in new[] { "Batch", "Loops", "Email", "Equipment", "Trend", "Alarm", "Synoptic", "Program", "Security", "BatchView",
                 "EFT", "DataLog", "AlarmLog", "EventLog", "UserDefinedEventLog", "StaticVariables", "GlobalVariables" })
             {
@@ -124,7 +132,7 @@ namespace CsTests
             var dataLog = new DataTable();
             db.GetDb(dataLog, name, "DataLog");
             Assert.Equal(21, dataLog.Columns.Count);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.TroubleshootDb(name, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.TroubleshootDb(name, "Batch")).SqlError);
             Drop(name);
         }
 
@@ -133,7 +141,7 @@ namespace CsTests
         {
             string name = "DbSetupTestGone" + Run;
             Drop(name);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.CreateDb(name, "Batch")).SqlError);
             decimal id = 900000 + Environment.TickCount % 90000;
             db.AddDb(new Batch { BatchName = name, DateTime = new DateTime(2026, 1, 2) }, Recipe, "Batch");
             db.AddDb(new RunningBatches { BatchID = id, BatchName = name, Running = true }, Recipe, "RunningBatches");
@@ -147,7 +155,7 @@ namespace CsTests
             Assert.DoesNotContain(Read(Recipe, "Batch", "BatchID").Cast<Batch>(), b => b.BatchName == name);
             Assert.DoesNotContain(Read(Recipe, "RunningBatches", null).Cast<RunningBatches>(), b => b.BatchName == name);
             // The database itself was dropped, so it can be made again.
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.CreateDb(name, "Batch")).SqlError);
             Drop(name);
         }
 
@@ -231,7 +239,7 @@ namespace CsTests
         {
             string name = "DbSetupTestCopy" + Run;
             Drop(name);
-            Assert.Equal(SqlInformation.SqlExceptionType.Success, db.CreateDb(name, "Batch").SqlError);
+            Assert.Equal(SqlInformation.SqlExceptionType.Success, NoDialog(() => db.CreateDb(name, "Batch")).SqlError);
             foreach (var table in new[] { "Loops", "Email", "Equipment", "Trend", "Alarm", "Synoptic", "Program", "Batch", "Security", "BatchView" })
             {
                 var spec = Tables.Single(t => t.Table == table);
