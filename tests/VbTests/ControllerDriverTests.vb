@@ -6,35 +6,8 @@ Imports NbsAfsModbus
 ''' Each driver has its own port, and controller ID 9 is absent everywhere.
 ''' </summary>
 Public Class ControllerDriverTests
-    Implements IClassFixture(Of ControllerDriverTests.PortLock)
     Private Const RunDir As String = "/tmp/bioreactor-controllers/"
     Private Const Absent As Integer = 9
-
-    ''' <summary>
-    ''' A serial line carries one conversation at a time, and test runs of one checkout may overlap:
-    ''' these tests wait (at most 2 minutes) until no other run holds the lock, a listener on
-    ''' 127.0.0.1:5029.
-    ''' </summary>
-    Public Class PortLock
-        Implements IDisposable
-        Private ReadOnly mLock As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 5029)
-
-        Public Sub New()
-            Dim deadline = Date.Now.AddMinutes(2)
-            Do
-                Try
-                    mLock.Start()
-                    Return
-                Catch ex As Net.Sockets.SocketException When Date.Now < deadline
-                    Threading.Thread.Sleep(200)
-                End Try
-            Loop
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            mLock.Stop()
-        End Sub
-    End Class
 
     Private Shared Function Toggle(ByVal Current As String, ByVal A As String, ByVal B As String) As String
         Return If(CSng(Current) = CSng(A), B, A)
