@@ -331,11 +331,12 @@ namespace DbSetup
             }
             catch (SqlException SQLex)
             {
-                // This comparison matches the exact server message text. The "already exists" case
+                // This comparison matches the exact server message text (Errors[0]: Mono's Message
+                // repeats it on a second line). The "already exists" case
                 // is treated as a database whose .mdf file is gone but whose entry is still
                 // registered. Any other SQL error is shown to the user and mapped through
                 // getExceptiondetails.
-                if (SQLex.Message != "Database '" + databaseName + "' already exists. Choose a different database name.")
+                if (SQLex.Errors[0].Message != "Database '" + databaseName + "' already exists. Choose a different database name.")
                 {
                     MessageBox.Show(SQLex.Message.ToString(), "Database Creation", MessageBoxButtons.OK, MessageBoxIcon.Error);
                     eventLogger.LogEvent(JalbeLia.LogType.Error, JalbeLia.LogTargets.File, " " + sTrace.GetFrame(1).GetMethod() + " Databasesetup.CreateDb  Database Name is " + databaseName + " Type is " + type + " -  Error Number " + SQLex.Number + " " + SQLex.ToString());

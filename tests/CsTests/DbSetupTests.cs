@@ -117,6 +117,11 @@ namespace CsTests
             var recipes = new ArrayList();
             db.GetDb(ref recipes, missing, "Recipe");
             Assert.Equal("R1", ((Recipe)Assert.Single(recipes)).RecipeName);
+
+            // CreateDb on a recipe database that exists offers to make it anew, and Yes drops it.
+            SqlInformation again = null;
+            Assert.Contains("has been deleted", Assert.Single(WithDialogs(() => again = db.CreateDb(missing, "Recipe"), yes: true)));
+            Assert.Equal(SqlInformation.SqlExceptionType.DeletedDatabase, again.SqlError);
             Drop(missing);
 
             // A batch database with all its tables.
