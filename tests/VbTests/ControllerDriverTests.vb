@@ -29,6 +29,26 @@ Public Class ControllerDriverTests
         AppDomain.CurrentDomain.ExecuteAssembly(exe)
     End Sub
 
+    ''' <summary>
+    ''' A setpoint written at Offset comes back in the SP read at Index, a lock write toggles the
+    ''' lock, and the absent ID is not found.
+    ''' </summary>
+    Private Shared Sub WritesSetpointAndLockAndMissesAbsentID(ByVal drv As AfsModbus, ByVal ID As Integer, ByVal Offset As Integer, ByVal Index As Integer, ByVal A As String, ByVal B As String)
+        Assert.False(drv.GetSetpoints(ID))
+        Dim sp = Toggle(drv.ReadMsg.Split(" "c)(Index), A, B)
+        Assert.False(drv.UpdateSetpoints(ID, Offset, sp))
+        Assert.False(drv.GetSetpoints(ID))
+        Assert.Equal(CSng(sp), CSng(drv.ReadMsg.Split(" "c)(Index)))
+
+        Assert.False(drv.GetLock(ID))
+        Dim lock = (1 - CInt(drv.ReadMsg)).ToString
+        Assert.False(drv.UpdateLock(ID, lock))
+        Assert.False(drv.GetLock(ID))
+        Assert.Equal(lock, drv.ReadMsg)
+
+        Assert.True(drv.GetLoopnames(Absent))
+    End Sub
+
     <Fact>
     Public Sub ABModbusComReadsWritesAndFindsControllers()
         RunEntryProgramBesideTests()
@@ -96,19 +116,7 @@ Public Class ControllerDriverTests
             Assert.EndsWith("K3 B310CTRL", drv.ReadMsg)
 
             ' Offsets count loops from 1: offset 2 is the second loop.
-            Assert.False(drv.GetSetpoints(2))
-            Dim sp = Toggle(drv.ReadMsg.Split(" "c)(1), "6.5", "7.5")
-            Assert.False(drv.UpdateSetpoints(2, 2, sp))
-            Assert.False(drv.GetSetpoints(2))
-            Assert.Equal(CSng(sp), CSng(drv.ReadMsg.Split(" "c)(1)))
-
-            Assert.False(drv.GetLock(2))
-            Dim lock = (1 - CInt(drv.ReadMsg)).ToString
-            Assert.False(drv.UpdateLock(2, lock))
-            Assert.False(drv.GetLock(2))
-            Assert.Equal(lock, drv.ReadMsg)
-
-            Assert.True(drv.GetLoopnames(Absent))
+            WritesSetpointAndLockAndMissesAbsentID(drv, 2, 2, 1, "6.5", "7.5")
         Finally
             drv.Close()
         End Try
@@ -139,19 +147,7 @@ Public Class ControllerDriverTests
             Assert.EndsWith("K3 B310CTRL", drv.ReadMsg)
 
             ' A setpoint goes out in an 81-character "MS" message, field 3 for the third loop.
-            Assert.False(drv.GetSetpoints(1))
-            Dim sp = Toggle(drv.ReadMsg.Split(" "c)(2), "35.5", "30")
-            Assert.False(drv.UpdateSetpoints(1, 3, sp))
-            Assert.False(drv.GetSetpoints(1))
-            Assert.Equal(CSng(sp), CSng(drv.ReadMsg.Split(" "c)(2)))
-
-            Assert.False(drv.GetLock(1))
-            Dim lock = (1 - CInt(drv.ReadMsg)).ToString
-            Assert.False(drv.UpdateLock(1, lock))
-            Assert.False(drv.GetLock(1))
-            Assert.Equal(lock, drv.ReadMsg)
-
-            Assert.True(drv.GetLoopnames(Absent))
+            WritesSetpointAndLockAndMissesAbsentID(drv, 1, 3, 2, "35.5", "30")
         Finally
             drv.Close()
         End Try
