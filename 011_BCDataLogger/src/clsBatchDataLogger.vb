@@ -114,7 +114,9 @@ Partial Public Class clsBatchDataLogger
                         Else
                             miLogInterval = 60
                             drTmp("DataLogInterval") = miLogInterval
-                            SqlInf = moDB.UpdateDb(drTmp, msDBName, "Batch")
+                            Dim arlBt As New ArrayList : moDB.GetDb(arlBt, msDBName, "Batch")
+                            For Each bt As Batch In arlBt : If bt.BatchName = msDBName Then bt.DataLogInterval = miLogInterval : SqlInf = moDB.UpdateDb(bt, msDBName, "Batch")
+                            Next
                         End If
                         Exit For
                     End If
@@ -558,7 +560,7 @@ Partial Public Class clsBatchDataLogger
             Next
 
             'Save the database
-            SqlInf = moDB.UpdateDb(dbaLp, msDBName, "Loops")
+            For Each dbrLp In dbaLp : SqlInf = moDB.UpdateDb(dbrLp, msDBName, "Loops") : Next
         Catch ex As Exception
             If (moErrLog IsNot Nothing) Then moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.ErrMsgBox, JalbeLia.JalbeLia.LogTargets.File, "Error in BatchDataLogger.ChangeShutdown UpdateDB - " & ex.ToString)
         End Try

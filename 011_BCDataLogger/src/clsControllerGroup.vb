@@ -63,7 +63,7 @@ Friend Class clsControllerGroup
         End Get
         Set(ByVal value As Boolean)
             'Use the Lock property
-            mbLocked = Locked
+            mbLocked = value
         End Set
     End Property
 

@@ -169,6 +169,7 @@ Public Class frmMain
             End If
         Next
 
+        StopLogger(msDBName)
         moCurrStat.Remove(msDBName)
         If moDataLog IsNot Nothing Then moDataLog.BatchRunning = False
         ShowTitle()
@@ -193,6 +194,7 @@ Public Class frmMain
         Dim dtStat As New DataTable
         moDB.CreateCurrentStatusDT(dtStat)
         moCurrStat.Add(BatchName, dtStat)
+        StartLogger(BatchName)
     End Sub
 
     Public Function FindRecipe(ByVal RecipeName As String) As Recipe
