@@ -249,7 +249,7 @@ Public Class ABModbusCom
         sProcedures.Push(mProcName)
         mProcName = System.Reflection.MethodBase.GetCurrentMethod.Name
 
-        If LoopNum > 0 And LoopNum < MAXLOOPS Then
+        If LoopNum >= 0 And LoopNum < MAXLOOPS Then ' loop 0 (the first, register 124) too, as the Single overload and BioFloProAB (Offset - 1) expect
             ' Convert.ToSingle parses with the current culture and throws FormatException on text
             ' that is not a number. This call sits outside any Try.
             err = UpdateSetpointModbus(LoopNum, Convert.ToSingle(Value))

@@ -18,7 +18,7 @@ namespace RegServer
             Process thisProcess = Process.GetCurrentProcess();
             // Servers are searched for beside this executable, not in the current working
             // directory.
-            FileInfo thisFile = new System.IO.FileInfo(thisProcess.MainModule.FileName);
+            FileInfo thisFile = new System.IO.FileInfo(System.Reflection.Assembly.GetEntryAssembly().Location); // under Mono MainModule is the mono binary
 
 			//Find Server
 			string serverDir = thisFile.DirectoryName;

@@ -2027,7 +2027,7 @@ Public Class AfsClass
         Dim ibaseIndex As Integer = CalcLoopBaseIndex(curDev)
         ' The four values go to the indices one to four past the lock index. A device with base 0
         ' and 3 loops gives 16 to 19.
-        ibaseIndex += (Devices(curDev).numloops * (MAXDEVITEMS - 2))
+        ibaseIndex += (Devices(curDev).numloops * (MAXDEVITEMS - 2)) - 1 ' no Lock item: Name is right after the loops
         Try
             lIndex = 0
             If err = True Then

@@ -352,7 +352,7 @@ namespace OPCDA.NET
                 for (int i = 0; i < hServer.Length; i++)
                 {
                     entries.TryGetValue(hServer[i], out found[i]);
-                    items.Add(found[i] == null ? "0" : found[i].ServerItem.ToString());
+                    items.Add(found[i] == null ? "-1" : found[i].ServerItem.ToString());
                 }
             string[] r = server.Request(items.ToArray());
             int hr = int.Parse(r[0]);
