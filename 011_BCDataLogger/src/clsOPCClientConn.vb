@@ -217,9 +217,7 @@ Friend Class clsOPCClientConn
 
     Public Function LockController(ByVal EqName As String, ByVal Lock As Boolean) As Boolean
         If Not moCtrls.ContainsKey(EqName) Then Return False
-        If Not moCtrls(EqName).WriteLock(Lock) Then Return False
-        moCtrls(EqName).Locked = Lock
-        Return True
+        Return moCtrls(EqName).WriteLock(Lock)
     End Function
 
     Public Sub UnlockAllControllers()

@@ -1,7 +1,9 @@
 Imports DbSetup
 
 ' The batch data logger (011) as the main window runs it for a running batch, against the SQL
-' Server stand-in. Each test makes its own recipe and batch and stops the batch at the end.
+' Server stand-in and the OPC server of bin/ (014 on the simulated controllers). Each test makes
+' its own recipe and batch and stops the batch at the end.
+<Collection("Simulated controllers")>
 Public Class BCDataLoggerTests
     Implements IDisposable
 
@@ -10,7 +12,10 @@ Public Class BCDataLoggerTests
     Private ReadOnly moMain As New QuavovexMdiParent.frmMain
     Private moRecipe As Recipe
 
+    Private Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+
     Public Sub New()
+        RunServerExe(Path.Combine(BinDir, "NBSMODBUS.exe"), "/RegServer")
         Assert.Equal("", moMain.NewRecipe("R" & msBatch))
         moRecipe = moMain.FindRecipe("R" & msBatch)
     End Sub
@@ -26,12 +31,39 @@ Public Class BCDataLoggerTests
         Return arl
     End Function
 
-    ' A recipe loop; with an Equipment name it is that controller's loop, else a user loop.
-    Private Function AddLoop(ByVal AliasName As String) As Loops
+    Private Shared Sub RunServerExe(ByVal Exe As String, ByVal Switch As String)
+        Dim p = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Switch) With {.UseShellExecute = False})
+        Assert.True(p.WaitForExit(30000))
+        Assert.Equal(0, p.ExitCode)
+    End Sub
+
+    ' A controller of the recipe, served by the OPC server ProgID; returns its EquipmentID.
+    Private Function AddController(ByVal Name As String, ByVal ProgID As String) As Decimal
+        Dim eq As New Equipment
+        eq.EquipmentName = Name
+        eq.OPCServerName = ProgID
+        eq.Description = "NBS Controller"
+        eq.RecipeID = moRecipe.RecipeID
+        Assert.Equal(SqlInformation.SqlExceptionType.Success, moDB.AddDb(eq, "RecipeDatabase", "Equipment").SqlError)
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, moRecipe.RecipeID, "RecipeDatabase", "Equipment")
+        Return arl.Cast(Of Equipment).Single(Function(e) e.EquipmentName = Name).EquipmentID
+    End Function
+
+    ' A recipe loop: with a controller, its loop Item ("Dev.Loop"), else a user loop.
+    Private Function AddLoop(ByVal AliasName As String, Optional ByVal EqID As Decimal = 0, Optional ByVal Item As String = "") As Loops
         Dim oLoop As New Loops
         oLoop.AliasName = AliasName
-        oLoop.LoopName = AliasName
+        oLoop.LoopName = If(Item = "", AliasName, Item.Split("."c)(1))
         oLoop.RecipeID = moRecipe.RecipeID
+        If EqID > 0 Then
+            oLoop.EquipmentID = EqID
+            oLoop.OPCServerTagPV = Item & ".PV"
+            oLoop.OPCServerTagSP = Item & ".SP"
+            oLoop.OPCServerTagOUT = Item & ".OU"
+            oLoop.OPCServerTagMODE = Item & ".Mode"
+            oLoop.OPCServerTagUNITS = Item & ".Units"
+        End If
         Assert.Equal(SqlInformation.SqlExceptionType.Success, moDB.AddDb(oLoop, "RecipeDatabase", "Loops").SqlError)
         Return oLoop
     End Function
@@ -61,14 +93,21 @@ Public Class BCDataLoggerTests
         Return Rows("Program").Cast(Of Program).Single(Function(p) p.Comments = oProg.Comments).RecordID
     End Function
 
-    ' Waits up to Seconds for Cond.
+    ' Waits up to Seconds for Cond (the status table changes meanwhile, so a read may fail).
     Private Shared Function WaitFor(ByVal Cond As Func(Of Boolean), Optional ByVal Seconds As Integer = 30) As Boolean
         Dim dEnd As Date = Now.AddSeconds(Seconds)
-        Do Until Cond()
+        Do
+            Try
+                If Cond() Then Return True
+            Catch ex As Exception
+            End Try
             If Now > dEnd Then Return False
             Threading.Thread.Sleep(250)
         Loop
-        Return True
+    End Function
+
+    Private Function BatchLoop(ByVal AliasName As String) As Decimal
+        Return Rows("Loops").Cast(Of Loops).Single(Function(l) l.AliasName = AliasName).LoopID
     End Function
 
     Private Function StatusRow(ByVal LoopID As Decimal) As DataRow
@@ -118,6 +157,91 @@ Public Class BCDataLoggerTests
             Assert.InRange((logs(i).Datetime - logs(i - 1).Datetime).TotalSeconds, 3.5, 6.5)
         Next
         Assert.Equal(5.0F, Rows("Program").Cast(Of Program).Single(Function(p) p.Element = "UserLp").Value)
+    End Sub
+
+    <Fact>
+    Public Sub CurrentStatusFollowsTheController()
+        AddLoop("Temp2", AddController("MOD_2", "QUAVOVEX.NBSMODBUS"), "MOD_2.Temp")
+        Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        Dim iLoop As Decimal = BatchLoop("Temp2")
+
+        Assert.True(WaitFor(Function() StatusRow(iLoop)("Quality") = "Good" AndAlso StatusRow(iLoop)("Units") = "C" AndAlso StatusRow(iLoop)("Mode") = "Auto"))
+        Dim fPV As Single = StatusRow(iLoop)("PV")
+        Assert.InRange(fPV, 30.0F, 45.0F)
+        Assert.True(WaitFor(Function() StatusRow(iLoop)("PV") <> fPV))
+        Assert.InRange(CDate(StatusRow(iLoop)("Time Stamp")), Now.AddSeconds(-15), Now.AddSeconds(1))
+    End Sub
+
+    ' Input (constant 9) → Limit (7.25..2) → SetPt of the pH loop: the controller's setpoint comes
+    ' back as 7.25.
+    <Fact>
+    Public Sub ProgramSetsTheControllerSetpoint()
+        AddLoop("pH2", AddController("MOD_2", "QUAVOVEX.NBSMODBUS"), "MOD_2.pH")
+        Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        Dim iLoop As Decimal = BatchLoop("pH2")
+        AddBlock("SetPt", AddBlock("Limit", AddBlock("Input", 0, Nothing, "9"), Nothing, "7.25", "2"), iLoop)
+
+        Assert.True(WaitFor(Function() StatusRow(iLoop)("Quality") = "Good" AndAlso StatusRow(iLoop)("SP") = 7.25F, 40))
+    End Sub
+
+    <Fact>
+    Public Sub InitialSetpointIsSentWhenTheLoopsChange()
+        AddLoop("Agit2", AddController("MOD_2", "QUAVOVEX.NBSMODBUS"), "MOD_2.Agit")
+        Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        Dim oLoop As Loops = Rows("Loops").Cast(Of Loops).Single
+        oLoop.InitialSetpoint = 123.5F
+        moDB.UpdateDb(oLoop, msBatch, "Loops")
+
+        Assert.Equal("", moMain.RefreshLogger(msBatch))
+        Assert.True(WaitFor(Function() StatusRow(oLoop.LoopID)("Quality") = "Good" AndAlso StatusRow(oLoop.LoopID)("SP") = 123.5F, 40))
+    End Sub
+
+    ' The lock goes to the controller and comes back through the server into the Equipment row.
+    <Fact>
+    Public Sub ControllerLockIsWrittenAndReadBack()
+        Dim iEq As Decimal = AddController("MOD_2", "QUAVOVEX.NBSMODBUS")
+        AddLoop("Level2", iEq, "MOD_2.Level")
+        Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        Dim Eq As Func(Of Equipment) = Function() Rows("Equipment").Cast(Of Equipment).Single
+        Assert.True(WaitFor(Function() Eq().DeviceLockable AndAlso Eq().CtrlVer = "1.05", 40))
+
+        Assert.True(moMain.BatchLogger(msBatch).LockController(iEq, True))
+        Assert.True(WaitFor(Function() Eq().Locked AndAlso Eq().Lock = "1", 60))
+        Assert.True(moMain.BatchLogger(msBatch).LockController(iEq, False))
+    End Sub
+
+    ' A copy of the AFS server with controller ID 1 (answers) and ID 9 (silent): the silent one's
+    ' loop stays bad, and when the server stops answering the other loop turns bad too.
+    <Fact>
+    Public Sub LoopsOfAControllerThatStopsAnsweringTurnBad()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, msBatch)
+        Directory.CreateDirectory(sDir)
+        For Each f In Directory.GetFiles(BinDir, "*.dll").Concat({Path.Combine(BinDir, "NBSAFS.exe")})
+            File.Copy(f, Path.Combine(sDir, Path.GetFileName(f)))
+        Next
+        File.WriteAllText(Path.Combine(sDir, "NBSAFS.exe.config"), File.ReadAllText(Path.Combine(BinDir, "NBSAFS.exe.config")) _
+                          .Replace("QUAVOVEX.NBSAFS", "QUAVOVEX.NBSAFS." & msBatch).Replace("5111", "5121"))
+        File.WriteAllText(Path.Combine(sDir, "AfsOPC.xml"), File.ReadAllText(Path.Combine(BinDir, "AfsOPC.xml")) _
+                          .Replace("""AFS_2""", """AFS_9""").Replace("<item key=""id"" value=""2"" />", "<item key=""id"" value=""9"" />"))
+        RunServerExe(Path.Combine(sDir, "NBSAFS.exe"), "/RegServer")
+        Try
+            AddLoop("Temp1", AddController("AFS_1", "QUAVOVEX.NBSAFS." & msBatch), "AFS_1.Temp")
+            AddLoop("Temp9", AddController("AFS_9", "QUAVOVEX.NBSAFS." & msBatch), "AFS_9.Temp")
+            Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+            Dim iLoop1 As Decimal = BatchLoop("Temp1"), iLoop9 As Decimal = BatchLoop("Temp9")
+            Assert.True(WaitFor(Function() StatusRow(iLoop1)("Quality") = "Good"))
+            Assert.Equal("Bad", StatusRow(iLoop9)("Quality"))
+
+            For Each sPid As String In Directory.GetDirectories("/proc").Select(AddressOf Path.GetFileName).Where(Function(d) IsNumeric(d))
+                Dim sCmd As String = ""
+                Try : sCmd = File.ReadAllText("/proc/" & sPid & "/cmdline") : Catch : End Try
+                If sCmd.Contains(sDir) Then Process.GetProcessById(CInt(sPid)).Kill()
+            Next
+            Assert.True(WaitFor(Function() StatusRow(iLoop1)("Quality") = "Bad"))
+        Finally
+            RunServerExe(Path.Combine(sDir, "NBSAFS.exe"), "/UnregServer")
+            Directory.Delete(sDir, True)
+        End Try
     End Sub
 
 End Class
