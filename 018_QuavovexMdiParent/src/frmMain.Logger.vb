@@ -42,7 +42,8 @@ Partial Public Class frmMain
         Return Nothing
     End Function
 
-    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+    ' Closing the main window disposes it, and with it the loggers.
+    Private Sub frmMain_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
         For Each sBatch As String In New List(Of String)(moLoggers.Keys)
             StopLogger(sBatch)
         Next
