@@ -778,7 +778,7 @@ Partial Public Class clsBatchDataLogger
                                     lp.OPCServerTagUNITS)
                             End If
                             Dim srvName As String = dr(0)("EquipmentName") & "." & lp.LoopName
-                            If UCase(Left(srv, 4)) = "QUAVOVEX." And cli.Item(dr(0)("EquipmentName")) Then
+                            If UCase(Left(srv, 9)) = "QUAVOVEX." And cli.Item(dr(0)("EquipmentName")) Then
                                 'Add the Loop Shutdown Item name
                                 If cli.AddLoopSDItem(lp.LoopID, srvName) Then
                                     lp.LoopShutdownable = True

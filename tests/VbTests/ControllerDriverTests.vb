@@ -5,6 +5,7 @@ Imports NbsAfsModbus
 ''' stubs/start). The test host gets the pty shim as LD_PRELOAD from controllers.runsettings.
 ''' Each driver has its own port, and controller ID 9 is absent everywhere.
 ''' </summary>
+<Collection("Simulated controllers")>
 Public Class ControllerDriverTests
     Private Const RunDir As String = "/tmp/bioreactor-controllers/"
     Private Const Absent As Integer = 9

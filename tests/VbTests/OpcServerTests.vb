@@ -1,0 +1,129 @@
+Imports OPCDA.NET
+
+''' <summary>
+''' 014's OPC servers (the generic server executable in bin/ hosting AfsClass, ModbusClass or
+''' BioFloProAB, started by the client as COM would) through the OPCDA.NET stand-in, on the simulated
+''' controllers of stubs/Controllers. In the controllers' collection, so no other test uses their
+''' ports at the same time.
+''' </summary>
+<Collection("Simulated controllers")>
+Public Class OpcServerTests
+    Private Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+
+    Private Shared Sub RunServerExe(ByVal Exe As String, ByVal Switch As String)
+        Dim p = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Switch) With {.UseShellExecute = False})
+        Assert.True(p.WaitForExit(30000))
+        Assert.Equal(0, p.ExitCode)
+    End Sub
+
+    ''' <summary>Adds the items to a new group and returns their server handles.</summary>
+    Private Shared Function AddItems(ByVal Grp As OpcGroup, ByVal IDs As String()) As Integer()
+        Dim defs = IDs.Select(Function(id, i) New OPCItemDef With {.ItemID = id, .HandleClient = i}).ToArray
+        Dim results() As OPCItemResult = Nothing
+        Grp.AddItems(defs, results)
+        Assert.All(results, Sub(r) Assert.Equal(0, r.Error))
+        Return results.Select(Function(r) r.HandleServer).ToArray
+    End Function
+
+    ''' <summary>Reads the items from the cache until Done holds for them (at most 40 s).</summary>
+    Private Shared Function ReadUntil(ByVal Grp As OpcGroup, ByVal Hs As Integer(), ByVal Done As Func(Of OPCItemState(), Boolean)) As OPCItemState()
+        Dim states() As OPCItemState = Nothing
+        For i = 1 To 80
+            Grp.Read(OPCDA.OPCDATASOURCE.OPC_DS_CACHE, Hs, states)
+            If Done(states) Then Return states
+            Threading.Thread.Sleep(500)
+        Next
+        Return states
+    End Function
+
+    ''' <summary>
+    ''' For each device kind: the client finds the registered server, browses controller, loop and
+    ''' items, gets the loop's live values from the controller (by callback and by cache read) and
+    ''' a device item, and a setpoint it writes reaches the controller and comes back.
+    ''' </summary>
+    <Theory>
+    <InlineData("NBSAFS", "AFS_1", "CtrlVer", "1.10")>
+    <InlineData("NBSMODBUS", "MOD_1", "CtrlVer", "1.05")>
+    <InlineData("BIOFLOPROAB", "BFP_1", "Address", "1")>
+    Public Sub ServerServesControllerLoopsAndWritesSetpoint(ByVal Kind As String, ByVal Dev As String, ByVal DevItem As String, ByVal DevValue As String)
+        RunServerExe(Path.Combine(BinDir, Kind & ".exe"), "/RegServer")
+        Dim list() As String = Nothing
+        Call New OPC.OpcServerBrowser().GetServerList(list)
+        Assert.Contains("QUAVOVEX." & Kind, list)
+
+        Dim srv As New OpcServer
+        Assert.Equal(0, srv.Connect("QUAVOVEX." & Kind))
+        Try
+            Dim tree As New BrowseTree(srv)
+            Assert.Equal(0, tree.CreateTree())
+            Dim devNode = tree.Root.Single(Function(n) n.Text = Dev)
+            Dim loopNode = devNode.Nodes.Cast(Of Windows.Forms.TreeNode).Single(Function(n) n.Text = "Temp")
+            Dim fields = loopNode.Nodes.Cast(Of Windows.Forms.TreeNode).ToDictionary(Function(n) n.Text)
+            Assert.Subset(New HashSet(Of String)(fields.Keys), New HashSet(Of String)({"PV", "SP", "OU", "Units", "Mode"}))
+            Assert.Equal(Dev & ".Temp.PV", tree.ItemName(fields("PV")))
+            Assert.Contains(devNode.Nodes.Cast(Of Windows.Forms.TreeNode), Function(n) n.Text = DevItem AndAlso tree.isItem(n))
+
+            Dim rc As Integer
+            Dim grp = srv.AddGroup("test", True, 500, 1, rc)
+            Dim ids = {Dev & ".Temp.PV", Dev & ".Temp.SP", Dev & ".Temp.Units", Dev & "." & DevItem}
+            Dim hs = AddItems(grp, ids)
+            Dim changes As New Concurrent.ConcurrentBag(Of OPCItemState)
+            AddHandler grp.DataChanged, Sub(s, e) Array.ForEach(e.sts, Sub(st) changes.Add(st))
+            grp.AdviseIOPCDataCallback()
+
+            Dim live = ReadUntil(grp, hs, Function(st) st.All(Function(x) x.Quality = 192) AndAlso CSng(st(0).DataValue) > 30 AndAlso
+                                                 CStr(st(2).DataValue) = "C" AndAlso CStr(st(3).DataValue) = DevValue)
+            Assert.InRange(CSng(live(0).DataValue), 30.0F, 45.0F)
+            Assert.Equal("C", live(2).DataValue)
+            Assert.Equal(DevValue, live(3).DataValue)
+            Assert.Contains(changes, Function(st) st.HandleClient = 0 AndAlso st.Quality = 192 AndAlso CSng(st.DataValue) > 30)
+
+            Dim sp = If(CSng(live(1).DataValue) = 36.5F, "37.5", "36.5")
+            Dim errs() As Integer = Nothing
+            grp.Write({hs(1)}, {CObj(CSng(sp))}, errs)
+            Assert.Equal(0, errs(0))
+            Dim back = ReadUntil(grp, {hs(1)}, Function(st) st(0).Quality = 192 AndAlso CSng(st(0).DataValue) = CSng(sp))
+            Assert.Equal(CSng(sp), CSng(back(0).DataValue))
+        Finally
+            srv.Disconnect()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A controller that does not answer (ID 9 on the AFS port) has its items marked with bad
+    ''' quality: a copy of the AFS server with its own configuration, ProgID and port.
+    ''' </summary>
+    <Fact>
+    Public Sub ControllerThatDoesNotAnswerHasBadQuality()
+        Dim dir = Path.Combine(Path.GetTempPath(), "opc-vbtest-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each f In Directory.GetFiles(BinDir, "*.dll").Concat({Path.Combine(BinDir, "NBSAFS.exe")})
+            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+        Next
+        File.WriteAllText(Path.Combine(dir, "NBSAFS.exe.config"), File.ReadAllText(Path.Combine(BinDir, "NBSAFS.exe.config")) _
+                          .Replace("QUAVOVEX.NBSAFS", "QUAVOVEX.NBSAFS.VBTEST").Replace("5111", "5119"))
+        Dim xml = XDocument.Load(Path.Combine(BinDir, "AfsOPC.xml"))
+        xml.Root.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "maxdevices").@value = "1"
+        xml.Root.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "comtimeout").@value = "200"
+        xml.Root.Element("Dev1").Elements.Single(Function(e) e.@key = "name").@value = "AFS_9"
+        xml.Root.Element("Dev1").Elements.Single(Function(e) e.@key = "id").@value = "9"
+        xml.Save(Path.Combine(dir, "AfsOPC.xml"))
+        RunServerExe(Path.Combine(dir, "NBSAFS.exe"), "/RegServer")
+
+        Dim srv As New OpcServer
+        Try
+            Assert.Equal(0, srv.Connect("QUAVOVEX.NBSAFS.VBTEST"))
+            Dim rc As Integer
+            Dim grp = srv.AddGroup("test", True, 500, 1, rc)
+            Dim hs = AddItems(grp, {"AFS_9.Temp.PV", "AFS_9.pH.SP"})
+            Dim st = ReadUntil(grp, hs, Function(s) s.All(Function(x) x.Quality <> 192))
+            Assert.All(st, Sub(x) Assert.NotEqual(CShort(192), x.Quality))
+            Assert.Equal("-Err-", st(0).DataValue)
+        Finally
+            srv.Disconnect()
+            RunServerExe(Path.Combine(dir, "NBSAFS.exe"), "/UnregServer")
+            Threading.Thread.Sleep(3000)
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+End Class
