@@ -23,7 +23,7 @@ Partial Public Class frmTrend
             'Note that moErrLog was initialized to a reference to a global error logger in the
             ' "LoadTrendDisplay" routine, so SHOULD point to a valid event logger.
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.SecondsToDecH - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.SecondsToDecH - " & excp.ToString)
             End If
             ResultString = ""
         End Try
@@ -71,7 +71,7 @@ Partial Public Class frmTrend
             'On error, clean up and write to log file
             If PenStyle IsNot Nothing Then PenStyle.Dispose()
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.DrawGrid - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.DrawGrid - " & excp.ToString)
             End If
         End Try
     End Sub
@@ -117,7 +117,7 @@ Partial Public Class frmTrend
             End If
         Catch excp As Exception
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.picGraphMouseDown - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.picGraphMouseDown - " & excp.ToString)
             End If
         End Try
     End Sub
@@ -168,7 +168,7 @@ Partial Public Class frmTrend
             End If
         Catch excp As Exception
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.picGraph_MouseMove - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.picGraph_MouseMove - " & excp.ToString)
             End If
         End Try
     End Sub
@@ -241,7 +241,7 @@ Partial Public Class frmTrend
 
             Catch excp As Exception
                 If moErrLog IsNot Nothing Then
-                    moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.ZoomGraph - In - " & excp.ToString)
+                    moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.ZoomGraph - In - " & excp.ToString)
                 End If
             End Try
 
@@ -261,7 +261,7 @@ Partial Public Class frmTrend
                 End If
             Catch excp As Exception
                 If moErrLog IsNot Nothing Then
-                    moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.ZoomGraph - Out - " & excp.ToString)
+                    moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.ZoomGraph - Out - " & excp.ToString)
                 End If
             End Try
         End If
@@ -314,7 +314,7 @@ Partial Public Class frmTrend
             Next iIndex
         Catch excp As Exception
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.GetRecipeID - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.GetRecipeID - " & excp.ToString)
             End If
         End Try
 
@@ -342,7 +342,7 @@ Partial Public Class frmTrend
             Next iIndex
         Catch excp As Exception
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.GetRecipeInUse - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.GetRecipeInUse - " & excp.ToString)
             End If
             bInUse = False
         End Try
@@ -383,7 +383,7 @@ Partial Public Class frmTrend
             Refresh()
         Catch excp As Exception
             If moErrLog IsNot Nothing Then
-                moErrLog.LogEvent(JalbeLia.LogType.Err, JalbeLia.LogTargets.File, "Error in frmTrend.cmbSpan_DDClosed - " & excp.ToString)
+                moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Err, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.cmbSpan_DDClosed - " & excp.ToString)
             End If
         End Try
     End Sub
