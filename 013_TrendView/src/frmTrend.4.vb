@@ -714,6 +714,7 @@ Partial Public Class frmTrend
             ' Stops at the next named loop, wrapping past 7 back to 0. If no loop is named,
             ' the search returns to the starting mode.
             If Not msLpNames(miAxisMode) = "" Then
+                SaveGraphSettingsToDB()
                 Me.Refresh()
                 Exit Sub
             End If

@@ -169,7 +169,7 @@ Private Function SelectDistinct(ByVal TableName As String, ByVal SourceTable As 
     nDTsec = nDT \ 1000             '(we would like ~1000 points, due to limited resolution)
 
     dt = New DataTable(TableName)
-    dt.Columns.Add("Datetime", SourceTable.Columns.Item("Datetime").DataType)
+    dt.Columns.Add(SourceTable.Columns.Item("Datetime").ColumnName, SourceTable.Columns.Item("Datetime").DataType)
 
     ' Being earlier than any logged time, this makes sure the first row is always kept.
     dt_last = "1/1/2000"    'A date that has been passed a long time ago
