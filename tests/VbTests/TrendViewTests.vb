@@ -37,7 +37,7 @@ Partial Public Class TrendViewTests
     Private Shared Sub WithDialog(ByVal sForm As String, ByVal Answer As Action(Of Form), ByVal Act As Action)
         Dim tmr As New Timer With {.Interval = 200}
         AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible And f.GetType.Name = sForm)
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) Not f.InvokeRequired AndAlso f.Visible And f.GetType.Name = sForm)
                                  If frm Is Nothing Then Return
                                  tmr.Stop()
                                  Answer(frm)
