@@ -577,12 +577,12 @@ Public Class ProgControl
         ' A non-numeric LoopID means no loop. FillEditFields and FillUserLoop test for this
         ' Nothing.
         If IsNumeric(ProgObj.LoopID1) Then
-            moLoopID1 = CInt(ProgObj.LoopID1)
+            moLoopID1 = CDec(ProgObj.LoopID1)
         Else
             moLoopID1 = Nothing
         End If
         If IsNumeric(ProgObj.LoopID2) Then
-            moLoopID2 = CInt(ProgObj.LoopID2)
+            moLoopID2 = CDec(ProgObj.LoopID2)
         Else
             moLoopID2 = Nothing
         End If
