@@ -122,6 +122,11 @@ Partial Public Class frmTimepro
         If Not ValidateRow(e.RowIndex) Then e.Cancel = True
     End Sub
 
+    ' Mono's DataGridView raises no RowValidating: there the row is checked as the user leaves it.
+    Private Sub dgvProfile_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvProfile.RowLeave
+        ValidateRow(e.RowIndex)
+    End Sub
+
     Private Function ValidateRow(ByVal Index As Integer) As Boolean
         Dim CellAction As DataGridViewComboBoxCell
         Dim EndHPos As Integer
