@@ -6,6 +6,7 @@ Imports ProgramView
 ' The program views (007) as the main window opens them, worked with the mouse and keyboard events the
 ' form handles, against the SQL Server stand-in. Each test uses its own recipe.
 Public Class ProgramViewTests
+    Implements IDisposable
     Private ReadOnly msRecipe As String = "ProgramView_" & Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "ProgramViewTests.log", "Test log "))
     Private ReadOnly moMain As New QuavovexMdiParent.frmMain
@@ -13,6 +14,7 @@ Public Class ProgramViewTests
     ' What the user does in the next dialog that opens (frmRenameView, frmTimepro, the script editor).
     Private moOnDialog As Action(Of Form)
     Private moRecipe As Recipe
+    Private ReadOnly moTimer As New Timer With {.Interval = 100}
 
     Public Sub New()
         Assert.Equal("", moMain.StartUp())
@@ -25,8 +27,7 @@ Public Class ProgramViewTests
         Next
         ' Message boxes are read and closed; other dialogs get moOnDialog.
         Dim handled As New HashSet(Of Form)
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
+        AddHandler moTimer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                        If Not f.Visible OrElse Not f.Modal OrElse handled.Contains(f) Then Continue For
                                        handled.Add(f)
@@ -40,7 +41,12 @@ Public Class ProgramViewTests
                                        End If
                                    Next
                                End Sub
-        timer.Start()
+        moTimer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moTimer.Dispose()
+        moMain.Dispose()
     End Sub
 
     Private Shared Sub Pump(ByVal ms As Integer)
