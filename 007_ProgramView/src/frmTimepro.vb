@@ -122,9 +122,14 @@ Partial Public Class frmTimepro
         If Not ValidateRow(e.RowIndex) Then e.Cancel = True
     End Sub
 
-    ' Mono's DataGridView raises no RowValidating: there the row is checked as the user leaves it.
+    ' Mono's DataGridView raises no RowValidating: there the row is checked as the user leaves a cell of
+    ' it, but not again while ValidateRow itself moves the current cell.
     Private Sub dgvProfile_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvProfile.RowLeave
+        Static bChecking As Boolean
+        If bChecking Then Exit Sub
+        bChecking = True
         ValidateRow(e.RowIndex)
+        bChecking = False
     End Sub
 
     Private Function ValidateRow(ByVal Index As Integer) As Boolean
