@@ -330,6 +330,30 @@ Public Class ProgramViewTests
     End Sub
 
     <Fact>
+    Public Sub BatchOpensTheRecipesViewAndAUserLoopRestartsItsStatusTable()
+        Dim frm = NewView()
+        Place(frm, "btnAdd", 40, 60)
+        CloseView(frm, "Dosing")
+        Dim sBatch = "B" & msRecipe
+        Assert.Equal("", moMain.NewBatch(sBatch, msRecipe))
+        Dim status = CType(GetType(QuavovexMdiParent.frmMain).GetField("moCurrStat", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(moMain), Dictionary(Of String, DataTable))
+        Dim before = status(sBatch)
+
+        frm = OpenView("Dosing")
+        Assert.Equal("Add", Assert.Single(Blocks(frm)).Element)
+        Dim usr = Place(frm, "btnUsr", 200, 60)
+        [Select](usr)
+        Field(Of TextBox)(usr, "txtA").Text = "Antifoam"
+        ClickCanvas(frm)
+
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, sBatch, "Loops")
+        Assert.Contains(arl.Cast(Of Loops), Function(l) l.AliasName = "Antifoam")
+        Assert.NotSame(before, status(sBatch))
+        Assert.Empty(moMessages)
+    End Sub
+
+    <Fact>
     Public Sub NewViewClosedUnderANameReopensAsSavedAndAfterAMove()
         Dim frm = NewView()
         Dim inp = Place(frm, "btnInp", 100, 120)
