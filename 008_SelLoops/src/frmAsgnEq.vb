@@ -78,6 +78,7 @@ Public Class frmAsgnEq
     Private Sub frmAsgnEq_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'Set the display labels
+        LocalizeForm()
         GroupBox1.Text = msBrowsing
 
         'Get database object

@@ -1731,7 +1731,7 @@ Public Class frmSelLoops
                 oLoopToDelete.EquipmentID = oRow.Cells("EquipmentID").Value
                 oLoopToDelete.AliasName = oRow.Cells("AliasName").Value
                 If IsNumeric(oRow.Cells("InitialSetpoint").Value) Then
-                    oLoopToDelete.InitialSetpoint = oRow.Cells("InitialSetpoint").Value
+                    oLoopToDelete.InitialSetpoint = CSng(oRow.Cells("InitialSetpoint").Value)
                 End If
                 oLoopToDelete.LoopName = oRow.Cells("LoopName").Value
                 oLoopToDelete.UserName = oRow.Cells("UserName").Value
@@ -1799,7 +1799,7 @@ Public Class frmSelLoops
             oLoop.EquipmentID = dgvLoops.Item("EquipmentID", Index).Value
             oLoop.AliasName = dgvLoops.Item("AliasName", Index).Value
             If IsNumeric(dgvLoops.Item("InitialSetpoint", Index).Value) Then
-                oLoop.InitialSetpoint = dgvLoops.Item("InitialSetpoint", Index).Value
+                oLoop.InitialSetpoint = CSng(dgvLoops.Item("InitialSetpoint", Index).Value)
             End If
             oLoop.LoopName = dgvLoops.Item("LoopName", Index).Value
             oLoop.UserName = dgvLoops.Item("UserName", Index).Value
@@ -2250,7 +2250,7 @@ Exit_Add3rdPLpToTable:
                     oLoopToDelete.EquipmentID = oRow.Cells("EquipmentID").Value
                     oLoopToDelete.AliasName = oRow.Cells("AliasName").Value
                     If IsNumeric(oRow.Cells("InitialSetpoint").Value) Then
-                        oLoopToDelete.InitialSetpoint = oRow.Cells("InitialSetpoint").Value
+                        oLoopToDelete.InitialSetpoint = CSng(oRow.Cells("InitialSetpoint").Value)
                     End If
                     oLoopToDelete.LoopName = oRow.Cells("LoopName").Value
                     oLoopToDelete.UserName = oRow.Cells("UserName").Value
