@@ -9,6 +9,13 @@ Public Class SelLoopsTests
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "SelLoopsTests.log", "Test log "))
     Private ReadOnly moNotes As New List(Of String)
 
+    ' The program here is the SDK's test host: NBSServerList.txt goes beside it, as it ships beside a program.
+    Public Sub New()
+        Dim src As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NBSServerList.txt")
+        Dim dst As String = Path.Combine(Application.StartupPath, "NBSServerList.txt")
+        If Not File.Exists(dst) OrElse File.ReadAllText(dst) <> File.ReadAllText(src) Then File.Copy(src, dst, True)
+    End Sub
+
     ' The main window with a new recipe (or, from it, a running batch) open.
     Private Function StartMain(ByVal Batch As Boolean) As QuavovexMdiParent.frmMain
         Dim frm As New QuavovexMdiParent.frmMain
@@ -34,6 +41,34 @@ Public Class SelLoopsTests
 
     Private Shared Function Grid(ByVal frm As Form) As DataGridView
         Return Find(Of DataGridView)(frm, "dgvLoops")
+    End Function
+
+    ' Presses the mouse on a node of the tree, as the user does before a click, double-click or drag.
+    Private Shared Sub Press(ByVal Node As TreeNode)
+        Node.EnsureVisible()
+        Dim pt As Drawing.Point = Node.Bounds.Location + New Drawing.Size(5, Node.Bounds.Height \ 2)
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Node.TreeView, {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+    End Sub
+
+    Private Shared Sub Raise(ByVal Ctl As Control, ByVal Name As String, ByVal Args As EventArgs)
+        GetType(Control).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Ctl, {Args})
+    End Sub
+
+    ' Expands a server under Local Servers (or a machine of Network Servers, when Machine is given).
+    Private Shared Function ExpandServer(ByVal loops As Form, ByVal ProgID As String, Optional ByVal Machine As String = Nothing) As TreeNode
+        Dim tv = Find(Of TreeView)(loops, "tvOPC")
+        Dim parent As TreeNode = tv.Nodes(0)
+        If Machine IsNot Nothing Then
+            parent = tv.Nodes(1).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = Machine)
+            parent.Expand()
+        End If
+        Dim srv As TreeNode = parent.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = ProgID)
+        srv.Expand()
+        Return srv
+    End Function
+
+    Private Shared Function Child(ByVal Node As TreeNode, ByVal Text As String) As TreeNode
+        Return Node.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = Text)
     End Function
 
     Private Shared Sub WaitFor(ByVal Cond As Func(Of Boolean), Optional ByVal Seconds As Integer = 30)
@@ -102,6 +137,141 @@ Public Class SelLoopsTests
     End Sub
 
     <Fact>
+    Public Sub TreeListsTheRegisteredServersWithTheirControllersAndLoops()
+        Dim frm = StartMain(False)
+        Dim loops = OpenLoops(frm)
+        Dim tv = Find(Of TreeView)(loops, "tvOPC")
+        Assert.Equal({"Local Servers", "Network Servers"}, tv.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Dim servers = tv.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToList()
+        Assert.Subset(servers.ToHashSet(), {"QUAVOVEX.NBSAFS", "QUAVOVEX.NBSMODBUS", "QUAVOVEX.BIOFLOPROAB"}.ToHashSet())
+        Assert.Contains(Environment.MachineName, tv.Nodes(1).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+
+        Dim srv = ExpandServer(loops, "QUAVOVEX.NBSAFS")
+        Assert.Equal({"AFS_1", "AFS_2"}, srv.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        ' The controllers' loops, without their items; a loop without a Shutdown item can not be shut down.
+        Dim lps = Child(srv, "AFS_1").Nodes.Cast(Of TreeNode).ToList()
+        Assert.Contains("Temp", lps.Select(Function(n) n.Text))
+        Assert.All(lps, Sub(n)
+                            Assert.Equal(0, n.Nodes.Count)
+                            Assert.Equal("NoShutDn", n.Tag)
+                        End Sub)
+        frm.Close()
+    End Sub
+
+    ' A controller loop's Loops row, with its tag IDs, and its controller's Equipment row.
+    Private Sub AssertNBSLoop(ByVal DBName As String, ByVal Ctrl As String, ByVal LoopName As String)
+        Dim dtEq As New DataTable
+        moDB.GetDb(dtEq, DBName, "Equipment")
+        Dim drEq As DataRow = dtEq.Select("EquipmentName = '" & Ctrl & "'").Single()
+        Assert.Equal("QUAVOVEX.NBSAFS", drEq("OPCServer"))
+        Assert.Equal("NBS Controller", drEq("Description"))
+        Dim drLp As DataRow = LoopRows(DBName, 0).Select("LoopName = '" & LoopName & "' And EquipmentID = " & drEq("EquipmentID").ToString).Single()
+        Assert.Equal(LoopName & "_" & Ctrl.Split("_"c)(1), drLp("AliasName"))
+        Dim tags = {"PV", "SP", "OUT", "MODE", "UNITS", "P", "I", "D", "DB", "CM", "Total", "SPL", "SPH"}.Select(Function(c) CStr(drLp("OPCServerTagID" & c)))
+        Assert.Equal({"PV", "SP", "OU", "Mode", "Units", "PGain", "IGain", "DGain", "DeadBand", "CtrlMode", "Total", "SPLowLim", "SPHighLim"}.Select(Function(f) Ctrl & "." & LoopName & "." & f), tags)
+    End Sub
+
+    ' A loop added with the Add button, one by a double-click and a whole controller dragged onto the grid.
+    <Fact>
+    Public Sub AddedControllerLoopsAreWrittenWithTheirTagsAndEquipment()
+        Dim frm = StartMain(True)
+        Dim loops = OpenLoops(frm)
+        Dim srv = ExpandServer(loops, "QUAVOVEX.NBSAFS")
+
+        Press(Child(Child(srv, "AFS_1"), "Temp"))
+        Find(Of Button)(loops, "btnAddNBS").PerformClick()
+        AssertNBSLoop("B" & msTag, "AFS_1", "Temp")
+        Assert.Equal({"Loops Table Changed|B" & msTag & "|0"}, moNotes)
+
+        Press(Child(Child(srv, "AFS_1"), "pH"))
+        Raise(Find(Of TreeView)(loops, "tvOPC"), "OnDoubleClick", EventArgs.Empty)
+        AssertNBSLoop("B" & msTag, "AFS_1", "pH")
+
+        Dim ctl = Child(srv, "AFS_2")
+        Press(ctl)
+        Raise(Grid(loops), "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, ctl.FullPath), 0, 10, 10, DragDropEffects.Copy, DragDropEffects.Copy))
+        For Each n As TreeNode In ctl.Nodes
+            AssertNBSLoop("B" & msTag, "AFS_2", n.Text)
+        Next
+        Assert.Equal(2 + ctl.Nodes.Count, Grid(loops).Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+        Assert.Equal(2 + ctl.Nodes.Count, CType(GetType(QuavovexMdiParent.frmMain).GetField("moCurrStat", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Dictionary(Of String, DataTable))("B" & msTag).Rows.Count)
+        frm.Close()
+    End Sub
+
+    ' Drags a tree node onto a control, as the user does.
+    Private Shared Sub DropOn(ByVal Target As Control, ByVal Node As TreeNode)
+        Press(Node)
+        Raise(Target, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, Node.FullPath), 0, 5, 5, DragDropEffects.Copy, DragDropEffects.Copy))
+    End Sub
+
+    ' A server that is not one of the program's own (here one reached as a network server) gets its
+    ' loops item by item: items dropped on the Loop Items boxes, a name, then Add.
+    <Fact>
+    Public Sub LoopOfDroppedItemsIsWrittenWithItsItemsAndEquipment()
+        Dim frm = StartMain(False)
+        Dim oRecipe As Recipe = frm.FindRecipe("R" & msTag)
+        Dim loops = OpenLoops(frm)
+        Dim sServer As String = Environment.MachineName & "\QUAVOVEX.NBSAFS"
+        Dim lp = Child(Child(ExpandServer(loops, "QUAVOVEX.NBSAFS", Environment.MachineName), "AFS_1"), "Temp")
+        Press(Child(lp, "PV"))
+        Assert.True(Find(Of GroupBox)(loops, "GroupBox2").Visible)
+
+        For Each box In {"txtPV|PV", "txtSP|SP", "txtOU|OU", "txtMD|Mode", "txtUN|Units"}
+            DropOn(Find(Of TextBox)(loops, box.Split("|"c)(0)), Child(lp, box.Split("|"c)(1)))
+        Next
+        Assert.Equal("AFS_1.Temp.PV", Find(Of TextBox)(loops, "txtLpName").Text)
+        ' An item of another server is refused.
+        Dim other = ExpandServer(loops, "QUAVOVEX.NBSMODBUS", Environment.MachineName).FirstNode.FirstNode
+        Assert.Equal({"All items of a loop must come from the server of its PV item."}, WithDialogs(Sub() DropOn(Find(Of TextBox)(loops, "txtSP"), Child(other, "SP"))))
+        Assert.Equal("AFS_1.Temp.SP", Find(Of TextBox)(loops, "txtSP").Text)
+
+        Find(Of TextBox)(loops, "txtLpName").Text = "Temperature 3P"
+        Find(Of Button)(loops, "btnAddItems").PerformClick()
+        Dim drLp As DataRow = LoopRows("", oRecipe.RecipeID).Rows.Cast(Of DataRow).Single()
+        Assert.Equal("Temperature 3P", drLp("AliasName"))
+        Assert.Equal({"PV", "SP", "OU", "Mode", "Units"}.Select(Function(f) "AFS_1.Temp." & f), {"PV", "SP", "OUT", "MODE", "UNITS"}.Select(Function(c) CStr(drLp("OPCServerTagID" & c))))
+        Dim dtEq As New DataTable
+        moDB.GetDb(oRecipe.RecipeID, dtEq, "RecipeDatabase", "Equipment")
+        Assert.Equal(drLp("EquipmentID"), dtEq.Select("EquipmentName = 'AFS_1' And OPCServer = '" & sServer & "'").Single()("EquipmentID"))
+        Assert.Equal({"Loops Table Changed|R" & msTag & "|0"}, moNotes)
+        frm.Close()
+    End Sub
+
+    ' A recipe's loops of controller AFS_1 are assigned to AFS_2 by a double-click on AFS_2 in the
+    ' Assign Equipment window; closing it saves them.
+    <Fact>
+    Public Sub AssignEquipmentMovesARecipesLoopsToAnotherController()
+        Dim frm = StartMain(False)
+        Dim oRecipe As Recipe = frm.FindRecipe("R" & msTag)
+        Dim loops = OpenLoops(frm)
+        Press(Child(ExpandServer(loops, "QUAVOVEX.NBSAFS"), "AFS_1"))
+        Find(Of Button)(loops, "btnAddNBS").PerformClick()
+        Dim iCount As Integer = LoopRows("", oRecipe.RecipeID).Rows.Count
+        Assert.NotEqual(0, iCount)
+
+        Dim shown As Boolean
+        WithDialogs(Sub() Find(Of Button)(loops, "btnAsEq").PerformClick(), OnForm:=Sub(f)
+                                                                                       shown = TypeOf f Is SelLoops.frmAsgnEq
+                                                                                       Press(Child(ExpandServer(f, "QUAVOVEX.NBSAFS"), "AFS_2"))
+                                                                                       Raise(Find(Of TreeView)(f, "tvOPC"), "OnDoubleClick", EventArgs.Empty)
+                                                                                       Find(Of Button)(f, "btnClose").PerformClick()
+                                                                                   End Sub)
+        Assert.True(shown)
+        Dim dtEq As New DataTable
+        moDB.GetDb(oRecipe.RecipeID, dtEq, "RecipeDatabase", "Equipment")
+        Dim eq2 As Decimal = dtEq.Select("EquipmentName = 'AFS_2'").Single()("EquipmentID")
+        Dim dt As DataTable = LoopRows("", oRecipe.RecipeID)
+        Assert.Equal(iCount, dt.Rows.Count)
+        Assert.All(dt.Rows.Cast(Of DataRow), Sub(r)
+                                                 Assert.Equal(eq2, r("EquipmentID"))
+                                                 Assert.Equal("AFS_2." & r("LoopName") & ".PV", r("OPCServerTagIDPV"))
+                                                 Assert.Equal("AFS_2." & r("LoopName") & ".SPHighLim", r("OPCServerTagIDSPH"))
+                                                 Assert.Equal(r("LoopName") & "_2", r("AliasName"))
+                                             End Sub)
+        frm.Close()
+    End Sub
+
+    <Fact>
     Public Sub EditedAliasAndSetpointAreStoredAndANonNumericSetpointIsRefused()
         Dim frm = StartMain(False)
         Dim oRecipe As Recipe = frm.FindRecipe("R" & msTag)
@@ -163,6 +333,67 @@ Public Class SelLoopsTests
         Assert.True(CBool(LoopRows("B" & msTag, 0).Rows(0)("InActive")))
         Assert.Contains("Deactivate Loop|B" & msTag & "|" & iLoopID, moNotes)
         Assert.Equal(0, dtStat.Rows.Count)
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CopyPutsThePictureOfTheWindowOnTheClipboard()
+        Dim frm = StartMain(False)
+        Dim loops = OpenLoops(frm)
+        Clipboard.Clear()
+        Find(Of Button)(loops, "btnCpy").PerformClick()
+        Dim img As Drawing.Bitmap = ClipboardImage()
+        Assert.Equal(New Drawing.Size(loops.ClientSize.Width, loops.ClientSize.Height - Find(Of StatusStrip)(loops, "StatusStrip1").Height), img.Size)
+        frm.Close()
+    End Sub
+
+    ' The clipboard's image as another program reads it: xclip asks for the BITMAP target, which Mono
+    ' answers with the serialized Bitmap (Mono's own GetImage does not read it back).
+    Private Shared Function ClipboardImage() As Drawing.Bitmap
+        Dim ms As New MemoryStream
+        For i As Integer = 1 To 5               ' Mono refuses the first request for a new clipboard image
+            Dim p = Process.Start(New ProcessStartInfo("xclip", "-selection clipboard -t BITMAP -o") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim copy = p.StandardOutput.BaseStream.CopyToAsync(ms)
+            WaitFor(Function() p.HasExited And copy.IsCompleted, 10)   ' this process owns the clipboard and answers meanwhile
+            If ms.Length > 0 Then Exit For
+        Next
+        ms.Position = 0
+        Return DirectCast(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(ms), Drawing.Bitmap)
+    End Function
+
+    ' Printed on the PDF printer of stubs/Printer, which writes the page into ~/PDF.
+    <Fact>
+    Public Sub PrintWritesThePictureOfTheWindowOnThePrinter()
+        Dim frm = StartMain(False)
+        Dim loops = OpenLoops(frm)
+        Dim dir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim tStart As Date = Now.AddSeconds(-1)
+        Dim dialog As String = ""
+        WithDialogs(Sub() Find(Of Button)(loops, "btnPrt").PerformClick(), OnForm:=Sub(f)
+                                                                                       dialog = f.GetType().Name
+                                                                                       f.AcceptButton.PerformClick()
+                                                                                   End Sub)
+        Assert.NotEqual("", dialog)
+        Dim pdf As String = Nothing
+        WaitFor(Function()
+                    pdf = If(Directory.Exists(dir), Directory.GetFiles(dir, "*.pdf").FirstOrDefault(Function(f) File.GetLastWriteTime(f) > tStart), Nothing)
+                    Return pdf IsNot Nothing
+                End Function, 60)
+        ' The page carries the window's title above its picture.
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Assert.Contains(loops.Text, p.StandardOutput.ReadToEnd())
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CloseTellsTheMainWindowWhichCanOpenTheLoopsAgain()
+        Dim frm = StartMain(False)
+        Dim loops = OpenLoops(frm)
+        Find(Of Button)(loops, "btnCls").PerformClick()
+        Assert.True(loops.IsDisposed)
+        Assert.Equal({"Loops Closing|R" & msTag & "|0"}, moNotes)
+        Assert.Equal("", frm.ShowLoops())
+        Assert.NotSame(loops, frm.MdiChildren.OfType(Of SelLoops.frmSelLoops).Single())
         frm.Close()
     End Sub
 
