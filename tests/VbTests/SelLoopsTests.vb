@@ -3,15 +3,29 @@ Imports System.Windows.Forms
 Imports DbSetup
 
 ' 008's Loops window as the main window opens it, against the SQL Server and OPC stand-ins
-' (stubs/start). Each test makes its own recipe or batch, named after SelLoops.
+' (stubs/start). Each test makes its own recipe or batch, named after SelLoops. In the controllers'
+' collection, since the OPC servers use the simulated controllers' ports.
+<Collection("Simulated controllers")>
 Public Class SelLoopsTests
     Private ReadOnly msTag As String = "SelLoops" & Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "SelLoopsTests.log", "Test log "))
     Private ReadOnly moNotes As New List(Of String)
 
-    ' The program here is the SDK's test host: NBSServerList.txt goes beside it, as it ships beside a program.
+    Private Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+    Private Shared mbRegistered As Boolean
+
+    ' The OPC servers of bin/ are registered once, as RegServer does. The program here is the SDK's
+    ' test host: NBSServerList.txt goes beside it, as it ships beside a program.
     Public Sub New()
-        Dim src As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NBSServerList.txt")
+        If Not mbRegistered Then
+            For Each sExe In {"NBSAFS", "NBSMODBUS", "BIOFLOPROAB"}
+                Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(BinDir, sExe & ".exe") & """ /RegServer") With {.UseShellExecute = False})
+                p.WaitForExit()
+                Assert.Equal(0, p.ExitCode)
+            Next
+            mbRegistered = True
+        End If
+        Dim src As String = Path.Combine(BinDir, "NBSServerList.txt")
         Dim dst As String = Path.Combine(Application.StartupPath, "NBSServerList.txt")
         If Not File.Exists(dst) OrElse File.ReadAllText(dst) <> File.ReadAllText(src) Then File.Copy(src, dst, True)
     End Sub
@@ -63,7 +77,7 @@ Public Class SelLoopsTests
             parent.Expand()
         End If
         Dim srv As TreeNode = parent.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = ProgID)
-        srv.Expand()
+        Assert.Empty(WithDialogs(Sub() srv.Expand()))
         Return srv
     End Function
 
