@@ -7,25 +7,15 @@ Imports DbSetup
 ' collection, since the OPC servers use the simulated controllers' ports.
 <Collection("Simulated controllers")>
 Public Class SelLoopsTests
+    Implements IClassFixture(Of SelLoopsServers)
+
     Private ReadOnly msTag As String = "SelLoops" & Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "SelLoopsTests.log", "Test log "))
     Private ReadOnly moNotes As New List(Of String)
 
-    Private Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
-    Private Shared mbRegistered As Boolean
-
-    ' The OPC servers of bin/ are registered once, as RegServer does. The program here is the SDK's
-    ' test host: NBSServerList.txt goes beside it, as it ships beside a program.
-    Public Sub New()
-        If Not mbRegistered Then
-            For Each sExe In {"NBSAFS", "NBSMODBUS", "BIOFLOPROAB"}
-                Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(BinDir, sExe & ".exe") & """ /RegServer") With {.UseShellExecute = False})
-                p.WaitForExit()
-                Assert.Equal(0, p.ExitCode)
-            Next
-            mbRegistered = True
-        End If
-        Dim src As String = Path.Combine(BinDir, "NBSServerList.txt")
+    ' The program here is the SDK's test host: NBSServerList.txt goes beside it, as it ships beside a program.
+    Public Sub New(ByVal Servers As SelLoopsServers)
+        Dim src As String = Path.Combine(SelLoopsServers.BinDir, "NBSServerList.txt")
         Dim dst As String = Path.Combine(Application.StartupPath, "NBSServerList.txt")
         If Not File.Exists(dst) OrElse File.ReadAllText(dst) <> File.ReadAllText(src) Then File.Copy(src, dst, True)
     End Sub
@@ -123,7 +113,7 @@ Public Class SelLoopsTests
     End Function
 
     ' An equipment row and one of its loops, as the Loops window writes them.
-    Private Function ArrangeLoop(ByVal DBName As String, ByVal RecipeID As Decimal) As Decimal
+    Private Sub ArrangeLoop(ByVal DBName As String, ByVal RecipeID As Decimal)
         Dim db As String = If(RecipeID = 0, DBName, "RecipeDatabase")
         Dim oEq As New Equipment With {.EquipmentName = "Ctl_1", .OPCServerName = "Srv", .Description = "NBS Controller", .RecipeID = RecipeID}
         Assert.Equal(SqlInformation.SqlExceptionType.Success, moDB.AddDb(oEq, db, "Equipment").SqlError)
@@ -133,8 +123,7 @@ Public Class SelLoopsTests
                                      .OPCServerTagPV = "Ctl_1.Temp.PV", .OPCServerTagSP = "Ctl_1.Temp.SP", .OPCServerTagOUT = "Ctl_1.Temp.OU",
                                      .OPCServerTagMODE = "Ctl_1.Temp.Mode", .OPCServerTagUNITS = "Ctl_1.Temp.Units"}
         Assert.Equal(SqlInformation.SqlExceptionType.Success, moDB.AddDb(oLoop, db, "Loops").SqlError)
-        Return dt.Rows(0)("EquipmentID")
-    End Function
+    End Sub
 
     Private Function LoopRows(ByVal DBName As String, ByVal RecipeID As Decimal) As DataTable
         Dim dt As New DataTable
@@ -375,6 +364,11 @@ Public Class SelLoopsTests
         Return DirectCast(New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Deserialize(ms), Drawing.Bitmap)
     End Function
 
+    Private Shared Function PdfText(ByVal Pdf As String) As String
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & Pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Return p.StandardOutput.ReadToEnd()
+    End Function
+
     ' Printed on the PDF printer of stubs/Printer, which writes the page into ~/PDF.
     <Fact>
     Public Sub PrintWritesThePictureOfTheWindowOnThePrinter()
@@ -388,14 +382,8 @@ Public Class SelLoopsTests
                                                                                        f.AcceptButton.PerformClick()
                                                                                    End Sub)
         Assert.NotEqual("", dialog)
-        Dim pdf As String = Nothing
-        WaitFor(Function()
-                    pdf = If(Directory.Exists(dir), Directory.GetFiles(dir, "*.pdf").FirstOrDefault(Function(f) File.GetLastWriteTime(f) > tStart), Nothing)
-                    Return pdf IsNot Nothing
-                End Function, 60)
         ' The page carries the window's title above its picture.
-        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Assert.Contains(loops.Text, p.StandardOutput.ReadToEnd())
+        WaitFor(Function() Directory.Exists(dir) AndAlso Directory.GetFiles(dir, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) > tStart AndAlso PdfText(f).Contains(loops.Text)), 60)
         frm.Close()
     End Sub
 
@@ -411,4 +399,27 @@ Public Class SelLoopsTests
         frm.Close()
     End Sub
 
+End Class
+
+' The OPC servers of bin/, registered as RegServer does, each with one client while the SelLoops
+' tests run (a server that a test leaves ends 2 s later and would refuse the next test's window
+' meanwhile); released when they are done.
+Public Class SelLoopsServers
+    Implements IDisposable
+    Friend Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
+    Private ReadOnly moServers As New List(Of OPCDA.NET.OpcServer)
+
+    Public Sub New()
+        For Each sExe In {"NBSAFS", "NBSMODBUS", "BIOFLOPROAB"}
+            Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(BinDir, sExe & ".exe") & """ /RegServer") With {.UseShellExecute = False})
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+            moServers.Add(New OPCDA.NET.OpcServer)
+            Assert.Equal(0, moServers.Last.Connect("QUAVOVEX." & sExe))
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moServers.ForEach(Sub(s) s.Disconnect())
+    End Sub
 End Class
