@@ -28,6 +28,9 @@ namespace DANSrv
         private const int OPC_E_UNKNOWNITEMID = unchecked((int)0xC0040007);
         private static object plugin;
         private static int clients;
+        private static bool closing;
+        private static TcpListener listener;
+        private static readonly object gate = new object();
 
         private static int Main(string[] args)
         {
@@ -56,7 +59,7 @@ namespace DANSrv
                 return 0;
             }
 
-            var listener = new TcpListener(IPAddress.Loopback, port);
+            listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();
             Assembly asm = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(exe), cfg["PlugInAssembly"]));
             plugin = asm.CreateInstance(cfg["PlugInClass"], true);
@@ -65,8 +68,10 @@ namespace DANSrv
             bool embedding = arg == "embedding";
             while (true)
             {
-                TcpClient c = listener.AcceptTcpClient();
-                Interlocked.Increment(ref clients);
+                TcpClient c;
+                try { c = listener.AcceptTcpClient(); }
+                catch (SocketException) { Thread.Sleep(Timeout.Infinite); return 0; }
+                lock (gate) clients++;
                 new Thread(() => Serve(c, embedding)) { IsBackground = true }.Start();
             }
         }
@@ -98,15 +103,18 @@ namespace DANSrv
             catch (IOException)
             {
             }
-            if (Interlocked.Decrement(ref clients) == 0 && embedding)
+            lock (gate) clients--;
+            if (!embedding) return;
+            Thread.Sleep(2000);
+            // No client for 2 s: stop accepting before the plug-in closes, so no client connects meanwhile.
+            lock (gate)
             {
-                Thread.Sleep(2000);
-                if (clients == 0)
-                {
-                    Call("Close");
-                    Environment.Exit(0);
-                }
+                if (clients != 0 || closing) return;
+                closing = true;
+                listener.Stop();
             }
+            Call("Close");
+            Environment.Exit(0);
         }
 
         private static List<string> Answer(string[] f)
