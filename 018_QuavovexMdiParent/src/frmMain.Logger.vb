@@ -6,13 +6,12 @@
 Partial Public Class frmMain
 
     Private moLoggers As New Dictionary(Of String, BCDataLogger.clsBatchDataLogger)
-    Private moLoggerGV As New GlobalVariables.GlobalVar
 
     ''' <summary>Starts the logger of a running batch, over its current-status table.</summary>
     Public Function StartLogger(ByVal BatchName As String) As String
         If Not moCurrStat.ContainsKey(BatchName) Then Return "The batch '" & BatchName & "' is not running."
         If moLoggers.ContainsKey(BatchName) Then Return ""
-        moLoggers.Add(BatchName, New BCDataLogger.clsBatchDataLogger(BatchName, moCurrStat(BatchName), moErrLog, moLoggerGV))
+        moLoggers.Add(BatchName, New BCDataLogger.clsBatchDataLogger(BatchName, moCurrStat(BatchName), moErrLog, moGV))
         Return ""
     End Function
 
