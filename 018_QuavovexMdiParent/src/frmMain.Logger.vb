@@ -5,33 +5,36 @@
 ''' </summary>
 Partial Public Class frmMain
 
-    Private moLoggers As New Dictionary(Of String, BCDataLogger.clsBatchDataLogger)
+    ' A logger takes 6 s per OPC server to start, so each starts on a thread of its own; the jobs
+    ' below wait for it where they need it.
+    Private moLoggers As New Dictionary(Of String, Task(Of BCDataLogger.clsBatchDataLogger))
 
     ''' <summary>Starts the logger of a running batch, over its current-status table.</summary>
     Public Function StartLogger(ByVal BatchName As String) As String
         If Not moCurrStat.ContainsKey(BatchName) Then Return "The batch '" & BatchName & "' is not running."
         If moLoggers.ContainsKey(BatchName) Then Return ""
-        moLoggers.Add(BatchName, New BCDataLogger.clsBatchDataLogger(BatchName, moCurrStat(BatchName), moErrLog, moGV))
+        Dim dtStat As DataTable = moCurrStat(BatchName)
+        moLoggers.Add(BatchName, Task.Factory.StartNew(Function() New BCDataLogger.clsBatchDataLogger(BatchName, dtStat, moErrLog, moGV), TaskCreationOptions.LongRunning))
         Return ""
     End Function
 
     ''' <summary>The batch's loops changed: the logger takes up the new loops and sends their initial setpoints.</summary>
     Public Function RefreshLogger(ByVal BatchName As String) As String
         If Not moLoggers.ContainsKey(BatchName) Then Return "The batch '" & BatchName & "' has no data logger."
-        moLoggers(BatchName).Rebuild()
-        moLoggers(BatchName).SendInitialSetpoints()
+        moLoggers(BatchName).Result.Rebuild()
+        moLoggers(BatchName).Result.SendInitialSetpoints()
         Return ""
     End Function
 
     Public Sub StopLogger(ByVal BatchName As String)
         If Not moLoggers.ContainsKey(BatchName) Then Exit Sub
-        moLoggers(BatchName).Dispose()
+        moLoggers(BatchName).Result.Dispose()
         moLoggers.Remove(BatchName)
     End Sub
 
     ''' <summary>The logger of a running batch, or Nothing.</summary>
     Public Function BatchLogger(ByVal BatchName As String) As BCDataLogger.clsBatchDataLogger
-        If moLoggers.ContainsKey(BatchName) Then Return moLoggers(BatchName)
+        If moLoggers.ContainsKey(BatchName) Then Return moLoggers(BatchName).Result
         Return Nothing
     End Function
 
@@ -41,11 +44,13 @@ Partial Public Class frmMain
         Return Nothing
     End Function
 
-    ' Closing the main window disposes it, and with it the loggers.
+    ' Closing the main window disposes it, and with it the loggers: each on a thread of its own
+    ' once it has started (each waits up to 2 s for its threads to end).
     Private Sub frmMain_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
-        For Each sBatch As String In New List(Of String)(moLoggers.Keys)
-            StopLogger(sBatch)
+        For Each t As Task(Of BCDataLogger.clsBatchDataLogger) In moLoggers.Values
+            t.ContinueWith(Sub(x) x.Result.Dispose(), TaskContinuationOptions.LongRunning)
         Next
+        moLoggers.Clear()
     End Sub
 
 End Class
