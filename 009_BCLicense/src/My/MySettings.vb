@@ -57,7 +57,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://www.calvotro.com/ws/ProductRegistration.asmx")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8091/ws/ProductRegistration.asmx")>  _
         Public ReadOnly Property BCLicense_com_calvotro_www_ProductRegistration() As String
             Get
                 Return CType(Me("BCLicense_com_calvotro_www_ProductRegistration"),String)
