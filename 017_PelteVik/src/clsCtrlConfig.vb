@@ -3,7 +3,7 @@ Public Class clsCtrlConfig
     ''' Arrays declared with MAXLOOPS as the upper bound have slots 0 to 61, 62 in all, and every
     ''' loop over them runs to MAXLOOPS inclusive.
     ''' </summary>
-    Private Const MAXLOOPS = 61
+    Private Const MAXLOOPS = 62 ' index 62: frmMain reads one past the 62 names of a Modbus controller (LpMax = their count)
     Dim mDevID, mName As String
     Dim mLpNames(MAXLOOPS) As String 'up to 60 loops per device for loops that are PID
     Dim mLpUnits(MAXLOOPS) As String 'up to 60 loops per device for loops that are PID

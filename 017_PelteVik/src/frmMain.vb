@@ -2,7 +2,7 @@ Imports System.XML
 Imports System.Xml.Serialization
 Imports System.IO
 Imports System.Text
-Imports QuavovexAfsModbus
+Imports NbsAfsModbus
 Imports TCPModbus
 ''' <summary>
 ''' Main setup form. Controller settings live in 32 slots of Devices, and a slot whose DevID is
@@ -1011,7 +1011,7 @@ Public Class frmMain
                     AFSdev = New AfsModbus(Devices(j).Port, Devices(j).protocol)
                     Devices(j).LpMax = 32
                 ElseIf Devices(j).protocol = "TCPMOD" Then
-                    AFSdev = New clsTCPModbusSkt(Devices(j).Name, Devices(j).ID, Devices(j).Port)
+                    AFSdev = New clsTCPModbusSkt(Devices(j).Name, j + 1, Devices(j).Port) ' the temporary ID below, unique as the constructor needs
                     Devices(j).LpMax = 31
                     ' With the sleep after Dispose, each TCP device blocks the UI thread for two
                     ' 2-second waits, about 4 s on top of the connection time.

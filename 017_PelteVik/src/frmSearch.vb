@@ -1,4 +1,4 @@
-Imports QuavovexAfsModbus
+Imports NbsAfsModbus
 Imports System.Text.RegularExpressions
 
 Public Class frmSearch
@@ -250,7 +250,7 @@ Public Class frmSearch
 
         If btnSearch.Text = "Search" Then
             bFound = False
-            Port = cmbPorts.SelectedItem
+            Port = cmbPorts.Text
             If optAFS.Checked Then
                 DevName = "AFS"
                 Protocol = "AFS"
@@ -271,7 +271,7 @@ Public Class frmSearch
                 AfsModbus.portname = Port
                 AfsModbus.setupport()
             Else
-                AfsModbus = New QuavovexAfsModbus.AfsModbus(Port, DevName)
+                AfsModbus = New NbsAfsModbus.AfsModbus(Port, DevName)
             End If
             ' This is a probe only: the port is opened and closed at once to check it is free
             ' before the page changes. SearchPort opens it again.
@@ -308,7 +308,7 @@ Public Class frmSearch
             ProgressBar1.Refresh()
             Refresh()
 
-            SearchPort(cmbPorts.SelectedItem)
+            SearchPort(Port)
 
             ' After an abort, the page has already been reset by the abort branch, so no result
             ' message is shown.
@@ -328,7 +328,7 @@ Public Class frmSearch
                 btnClose.Text = "Finish"
                 btnClose.Enabled = True
                 bAbort = True
-                tmpFont.Dispose()
+                ' tmpFont is not disposed: Label6 and lblStatus still draw with it (Mono fails to paint with a disposed font).
             End If
 
         ElseIf btnSearch.Text = "Cancel" And TabControl.SelectedIndex = TEDIT Then
@@ -494,7 +494,7 @@ Public Class frmSearch
                     End If
                     mCancel = False
                     'Close the dialogue
-                    Me.Hide()
+                    Me.Close() ' Close, as the other pages do: under Mono a hidden dialog leaves the main window disabled
                 Else
                     'Name is not identical and already in use.
                     MsgBox("The controller name already exists.  Please enter a unique name.")
@@ -518,7 +518,7 @@ Public Class frmSearch
             btnClose.Text = "Close"
             btnClose.Enabled = True
             TabControl.SelectedIndex = 0
-            tmpFont.Dispose()
+            ' tmpFont stays alive, as above.
         End If
 
     End Sub
@@ -544,10 +544,10 @@ Public Class frmSearch
 
             If optAFS.Checked Then
                 'Loop through the addresses
-                AfsModbus = New QuavovexAfsModbus.AfsModbus(Port, "AFS")
+                AfsModbus = New NbsAfsModbus.AfsModbus(Port, "AFS")
                 If AfsModbus.Open Then
                     For Index = iLowID To iHighID
-                        lblStatus.Text = "Searching " & cmbPorts.SelectedItem & " for ID " & Index.ToString
+                        lblStatus.Text = "Searching " & Port & " for ID " & Index.ToString
                         ' DoEvents lets Abort clicks and repaints run during this blocking scan.
                         ' Without it, bAbort could never change before the range ends.
                         My.Application.DoEvents()
@@ -581,10 +581,10 @@ Public Class frmSearch
 
             If optModbus.Checked Then
                 'Loop through the addresses
-                AfsModbus = New QuavovexAfsModbus.AfsModbus(Port, "MOD")
+                AfsModbus = New NbsAfsModbus.AfsModbus(Port, "MOD")
                 If AfsModbus.Open Then
                     For Index = iLowID To iHighID
-                        lblStatus.Text = "Searching " & cmbPorts.SelectedItem & " for ID " & Index.ToString
+                        lblStatus.Text = "Searching " & Port & " for ID " & Index.ToString
                         My.Application.DoEvents()
                         If bAbort Then
                             AfsModbus.Close()
@@ -607,7 +607,7 @@ Public Class frmSearch
                 AfsModbus.setupport()
                 If AfsModbus.Open Then
                     For Index = iLowID To iHighID
-                        lblStatus.Text = "Searching " & cmbPorts.SelectedItem & " for ID " & Index.ToString
+                        lblStatus.Text = "Searching " & Port & " for ID " & Index.ToString
                         My.Application.DoEvents()
                         If bAbort Then
                             AfsModbus.Close()
