@@ -31,6 +31,7 @@ Partial Class frmMain
         Me.mnuView = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuDataLog = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuTrend = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuLoops = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -86,7 +87,7 @@ Partial Class frmMain
         '
         'mnuView
         '
-        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuTrend})
+        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuLoops, Me.mnuTrend})
         Me.mnuView.Name = "mnuView"
         Me.mnuView.Text = "&View"
         '
@@ -97,6 +98,11 @@ Partial Class frmMain
         Me.mnuTrend.Name = "mnuTrend"
         Me.mnuTrend.Text = "&Trend"
         Me.mnuTrend.DropDownItems.Add("&New Trend View")
+        '
+        'mnuLoops
+        '
+        Me.mnuLoops.Name = "mnuLoops"
+        Me.mnuLoops.Text = "&Loops"
         '
         'frmMain
         '
@@ -126,4 +132,5 @@ Partial Class frmMain
     Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDataLog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTrend As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLoops As System.Windows.Forms.ToolStripMenuItem
 End Class
