@@ -16,7 +16,7 @@ Public Class FrmReport
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Try
-            errorLogger = New JalbeLia("C:\MellaVia\errorLogReports.txt", "Error", True) ' THE REPORT PROGRAM IS SHARING THE SAME ERROR LOG FILE WITH THE MELLAVIA PROGRAM
+            errorLogger = New JalbeLia(Application.StartupPath & "\errorLogReports.txt", "Error", True) ' THE REPORT PROGRAM IS SHARING THE SAME ERROR LOG FILE WITH THE MELLAVIA PROGRAM
             db = New DatabaseSetup(errorLogger)
             db.GetDb(dtBatch, "RecipeDatabase", "Batch")
             ComboBoxBatchName.DataSource = dtBatch
@@ -429,7 +429,7 @@ Public Class FrmReport
     Private Sub DisplayUserDefinedEventLog()
         Try
             Dim eventLogTable As New DataTable
-            db.GetDb(eventLogTable, currentBatch.BatchName, DbSetup.DatabaseSetup.DatabaseTables.EventLogUserDefined.ToString)
+            db.GetDb(eventLogTable, currentBatch.BatchName, DbSetup.DatabaseSetup.DatabaseTables.UserDefinedEventLog.ToString)
 
             Dim eventLogDataTAble As CrystalDecisions.CrystalReports.Engine.ReportDocument
             eventLogDataTAble = MainReport.OpenSubreport("User Defined Event Log")
@@ -495,7 +495,7 @@ Public Class FrmReport
             End If
 
             'get Batch start and end  time 
-            db.GetDb(dt, currentBatch.BatchName, DbSetup.DatabaseSetup.DatabaseTables.BatchStartEndTime.ToString)
+            db.GetDb(dt, currentBatch.BatchName, DbSetup.DatabaseSetup.DatabaseTables.EFT.ToString)
 
             'Display Batch start time
             Dim BatchStartTime As CrystalDecisions.CrystalReports.Engine.TextObject

@@ -75,7 +75,7 @@ Public Class frmMain
             oSql = moDB.DeleteDb(oRecipe.RecipeID, RecipeDB, sTable)
             If oSql.SqlError <> SqlInformation.SqlExceptionType.Success Then Return oSql.ExceptionMessage
         Next
-        oSql = moDB.DeleteDb(oRecipe, RecipeDB, "Recipe")
+        oSql = DeleteRecipeRow(oRecipe)
         If oSql.SqlError <> SqlInformation.SqlExceptionType.Success Then Return oSql.ExceptionMessage
 
         If msDBType = "Recipe" And msDBName = RecipeName Then
@@ -196,8 +196,7 @@ Public Class frmMain
     End Sub
 
     Public Function FindRecipe(ByVal RecipeName As String) As Recipe
-        Dim arl As New ArrayList
-        moDB.GetDb(arl, RecipeDB, "Recipe")
+        Dim arl As ArrayList = LiveRecipes()
         For Each oRecipe As Recipe In arl
             If oRecipe.RecipeName = RecipeName Then Return oRecipe
         Next
@@ -240,8 +239,7 @@ Public Class frmMain
 
     ' The recipe and batch lists are read each time the menu opens.
     Private Sub mnuLists_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuRecipe.DropDownOpening, mnuBatch.DropDownOpening
-        Dim arl As New ArrayList
-        moDB.GetDb(arl, RecipeDB, "Recipe")
+        Dim arl As ArrayList = LiveRecipes()
         FillMenu(mnuRecipeOpen, arl, "RecipeName", AddressOf mnuRecipeOpen_Click)
         FillMenu(mnuRecipeDelete, arl, "RecipeName", AddressOf mnuRecipeDelete_Click)
         FillMenu(mnuBatchNew, arl, "RecipeName", AddressOf mnuBatchNew_Click)
