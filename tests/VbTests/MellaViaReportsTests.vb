@@ -4,6 +4,13 @@ Imports MellaViaReports
 
 ' 010's report tool under Xvfb: a batch made through the main window with logged rows, picked in
 ' FrmReport's list; Display Report fills the viewer of the Crystal Reports stand-in.
+' Its windows and dialogs run while no other test class runs: Mono's Windows Forms on two test
+' threads at once crashes the test host.
+<CollectionDefinition("MellaViaReports windows", DisableParallelization:=True)>
+Public Class MellaViaReportsWindows
+End Class
+
+<Collection("MellaViaReports windows")>
 Public Class MellaViaReportsTests
     Private ReadOnly msTag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly msBatch As String = "MellaViaReportsB" & msTag
@@ -69,6 +76,7 @@ Public Class MellaViaReportsTests
                              End Sub
         tmr.Start()
         Find(Of Button)(frm, "ButtonDisplayReport").PerformClick()
+        tmr.Dispose()
 
         Dim viewer As Control = Find(Of Control)(frm, "CrystalReportViewer1")
         Dim sections As New Dictionary(Of String, String())
@@ -137,7 +145,9 @@ Public Class MellaViaReportsTests
         moDB.GetDb(arl, msBatch, "EFT")
         Dim dEnd As Date = CType(arl(0), EFT).EndTime
 
-        Dim report As Dictionary(Of String, String()) = DisplayReport(OpenReportTool(), "")
+        Dim frm As FrmReport = OpenReportTool()
+        Dim report As Dictionary(Of String, String()) = DisplayReport(frm, "")
+        frm.Close()
         Assert.Contains("EndTime: " & dEnd.ToString, report(""))
         Assert.Contains("RecipeName: Recipe Deleted", report(""))
     End Sub
@@ -145,7 +155,9 @@ Public Class MellaViaReportsTests
     <Fact>
     Public Sub SettingsStartTimeNarrowsTheLoggedRows()
         MakeBatch()
-        Dim report As Dictionary(Of String, String()) = DisplayReport(OpenReportTool(), "0:01:30")
+        Dim frm As FrmReport = OpenReportTool()
+        Dim report As Dictionary(Of String, String()) = DisplayReport(frm, "0:01:30")
+        frm.Close()
         Assert.Equal(2 + 18, report("DataLog SP, PV, Output, Mode and Units").Length)
         Assert.Equal(1 + 8 + 1 + 2, report("DataLog Process Values( Loops 1 to 8)").Length)
         Assert.Equal(3, report("Batch Alarm Log").Length)
@@ -168,6 +180,7 @@ Public Class MellaViaReportsTests
                              End Sub
         tmr.Start()
         Find(Of Button)(frm, "ButtonDisplayTrend").PerformClick()
+        tmr.Dispose()
         Assert.StartsWith("Batch: " & msBatch, sTitle)
         Assert.False(bEventButton)
         frm.Close()
