@@ -4,13 +4,6 @@ Imports MellaViaReports
 
 ' 010's report tool under Xvfb: a batch made through the main window with logged rows, picked in
 ' FrmReport's list; Display Report fills the viewer of the Crystal Reports stand-in.
-' Its windows and dialogs run while no other test class runs: Mono's Windows Forms on two test
-' threads at once crashes the test host.
-<CollectionDefinition("MellaViaReports windows", DisableParallelization:=True)>
-Public Class MellaViaReportsWindows
-End Class
-
-<Collection("MellaViaReports windows")>
 Public Class MellaViaReportsTests
     Private ReadOnly msTag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly msBatch As String = "MellaViaReportsB" & msTag
