@@ -384,7 +384,7 @@ Public Class SynElement
         RaiseEvent DragSizer(Me, Index, X, Y)
     End Sub
 
-    Private Sub moSizers_ReleaseSizer(ByVal Index As Integer) Handles moSizers.ReleaseSizer
+    Private Sub moSizers_ReleaseSizer(ByVal Index As Integer, ByVal X As Single, ByVal Y As Single) Handles moSizers.ReleaseSizer
         RaiseEvent DragSizerEnd(Me)
     End Sub
 

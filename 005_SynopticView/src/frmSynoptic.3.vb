@@ -25,7 +25,7 @@ Partial Public Class frmSynoptic
 
     Private Sub frmSynoptic_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        Dim oChildEventArgs As QuavovexMdiParent.ChildFormEventArgs
+        Dim oChildEventArgs As ChildFormEventArgs
         ' Only a new form is prompted for a name on close. A changed name triggers a full save and
         ' FormRenamed; an unchanged or empty name saves just the view name record. ParentNotify is
         ' raised in every case.
@@ -36,7 +36,7 @@ Partial Public Class frmSynoptic
                 ' Save using new view name
                 SaveSynopticViewToDB()
 
-                oChildEventArgs = New QuavovexMdiParent.ChildFormEventArgs(msViewName)
+                oChildEventArgs = New ChildFormEventArgs(msViewName)
                 oChildEventArgs.BatchName = msDBName
                 RaiseEvent FormRenamed(Me, oChildEventArgs)
             Else
@@ -44,7 +44,7 @@ Partial Public Class frmSynoptic
             End If
         End If
 
-        oChildEventArgs = New QuavovexMdiParent.ChildFormEventArgs("Synoptic Closing")
+        oChildEventArgs = New ChildFormEventArgs("Synoptic Closing")
         oChildEventArgs.BatchName = msDBName
         RaiseEvent ParentNotify(Me, oChildEventArgs)
     End Sub

@@ -655,7 +655,7 @@ Partial Public Class frmSynoptic
         Try
             ' Records are separated by "#" and fields by "|". Each record ends with "|#". Fields
             ' are not escaped, so no value may contain either character.
-            sStorage = "QUAVOVEX Synoptic Form|#"
+            sStorage = "NBS Synoptic Form|#"
 
             For Each scCtrl In colSynCtrl
                 If scCtrl.Selected Or SaveAll Then

@@ -240,6 +240,19 @@ Public Class clsSizerControl
         Next i
     End Sub
 
+    ' 005's elements take their handles along when brought to the front or sent to the back.
+    Public Sub SizersToFront()
+        For i As Integer = 0 To 7
+            Item(i).BringToFront()
+        Next i
+    End Sub
+
+    Public Sub SizersToBack()
+        For i As Integer = 0 To 7
+            Item(i).SendToBack()
+        Next i
+    End Sub
+
     Public Sub HideSizers()
         Dim i As Integer
 

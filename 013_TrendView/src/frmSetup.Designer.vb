@@ -224,5 +224,5 @@ Partial Class frmSetup
     Friend WithEvents cmbFormat As System.Windows.Forms.ComboBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents ColorDialog1 As System.Windows.Forms.ColorDialog
-    Friend WithEvents cmbColor As System.Windows.Forms.ComboBox
+    Public WithEvents cmbColor As System.Windows.Forms.ComboBox
 End Class

@@ -231,6 +231,31 @@ Public Class frmSetup
         cmbLoops.Items.Clear()
         cmbLoops.Items.Add("none")
     End Sub
+    ' 005's element dialog shows only the rows an element uses.
+    Public WriteOnly Property ShowParamOptions() As Boolean
+        Set(ByVal value As Boolean)
+            optPV.Visible = value
+            optSP.Visible = value
+            optOU.Visible = value
+        End Set
+    End Property
+
+    Public WriteOnly Property ShowColor() As Boolean
+        Set(ByVal value As Boolean)
+            Label4.Visible = value
+            cmbColor.Visible = value
+        End Set
+    End Property
+
+    Public WriteOnly Property ShowMinMax() As Boolean
+        Set(ByVal value As Boolean)
+            Label1.Visible = value
+            txtMin.Visible = value
+            Label2.Visible = value
+            txtMax.Visible = value
+        End Set
+    End Property
+
     Public Sub AddLoopsItem(ByVal LoopName As String)
         cmbLoops.Items.Add(LoopName)
     End Sub
