@@ -30,6 +30,7 @@ Partial Class frmMain
         Me.mnuBatchStop = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuView = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuDataLog = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuSynoptic = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -85,7 +86,7 @@ Partial Class frmMain
         '
         'mnuView
         '
-        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog})
+        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuSynoptic})
         Me.mnuView.Name = "mnuView"
         Me.mnuView.Text = "&View"
         '
@@ -93,6 +94,8 @@ Partial Class frmMain
         '
         Me.mnuDataLog.Name = "mnuDataLog"
         Me.mnuDataLog.Text = "&DataLog"
+        Me.mnuSynoptic.Name = "mnuSynoptic"
+        Me.mnuSynoptic.Text = "&Synoptic"
         '
         'frmMain
         '
@@ -121,4 +124,5 @@ Partial Class frmMain
     Friend WithEvents mnuBatchStop As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDataLog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSynoptic As System.Windows.Forms.ToolStripMenuItem
 End Class

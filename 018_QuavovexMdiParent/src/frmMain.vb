@@ -289,6 +289,7 @@ Public Class frmMain
 
     Private Sub mnuView_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView.DropDownOpening
         mnuDataLog.Enabled = msDBType = "Batch"
+        mnuSynoptic.Enabled = msDBType <> ""
     End Sub
 
     Private Sub mnuDataLog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDataLog.Click

@@ -1,0 +1,161 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DbSetup
+Imports SynopticView
+
+' 005's synoptic view as the main window opens it, driven under Xvfb through the form's own
+' controls and handlers. Each test makes its own recipe (names with "Syn" and a fresh tag).
+Public Class SynopticViewTests
+    Private ReadOnly msTag As String = "Syn" & Guid.NewGuid.ToString("N").Substring(0, 8)
+    Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "SynopticViewTests.log", "Test log "))
+    Private moMain As QuavovexMdiParent.frmMain
+
+    ' The main window with a new recipe (one loop "Temperature") open, and a new view of it.
+    Private Function NewView() As frmSynoptic
+        moMain = New QuavovexMdiParent.frmMain
+        moMain.Show()
+        Assert.Equal("", moMain.NewRecipe("R" & msTag))
+        Dim oLoop As New Loops With {.AliasName = "Temperature", .RecipeID = moMain.FindRecipe("R" & msTag).RecipeID}
+        moDB.AddDb(oLoop, "RecipeDatabase", "Loops")
+        Assert.Equal("", moMain.NewSynoptic())
+        Return Opened()
+    End Function
+
+    ' The view the main window opened last, after its first timer tick has read table Synoptic.
+    Private Function Opened() As frmSynoptic
+        Dim frm As frmSynoptic = moMain.MdiChildren.OfType(Of frmSynoptic).Last
+        Pump(800)
+        Return frm
+    End Function
+
+    Private Shared Sub Pump(ByVal ms As Integer)
+        Dim t As Date = Now.AddMilliseconds(ms)
+        Do While Now < t
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ' A control or member of the form (its fields are Friend or Private).
+    Private Shared Function Field(Of T)(ByVal obj As Object, ByVal Name As String) As T
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+        Dim p = obj.GetType.GetProperty(Name, flags)
+        If p IsNot Nothing Then Return CType(p.GetValue(obj), T)
+        Return CType(obj.GetType.GetField(Name, flags).GetValue(obj), T)
+    End Function
+
+    Private Shared Sub Invoke(ByVal obj As Object, ByVal Name As String, ByVal ParamArray Args() As Object)
+        Dim m = obj.GetType.GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).First(Function(x) x.Name = Name And x.GetParameters.Length = Args.Length)
+        m.Invoke(obj, Args)
+    End Sub
+
+    Private Shared Function Mouse(ByVal X As Integer, ByVal Y As Integer, Optional ByVal Button As MouseButtons = MouseButtons.Left) As MouseEventArgs
+        Return New MouseEventArgs(Button, 1, X, Y, 0)
+    End Function
+
+    Private Shared Sub Click(ByVal frm As Form, ByVal Name As String)
+        Field(Of ToolStripItem)(frm, Name).PerformClick()
+    End Sub
+
+    ' A press and release on the form's canvas, as a click there.
+    Private Shared Sub ClickAt(ByVal frm As frmSynoptic, ByVal X As Integer, ByVal Y As Integer, Optional ByVal Button As MouseButtons = MouseButtons.Left)
+        frm.MouseDownHandler(Mouse(X, Y, Button))
+        frm.MouseUpHandler(Mouse(X, Y, Button))
+    End Sub
+
+    ' A tool button, then a drag on the canvas: a new element.
+    Private Shared Function Place(ByVal frm As frmSynoptic, ByVal Button As String, ByVal X As Integer, ByVal Y As Integer) As SynElement
+        Click(frm, Button)
+        ClickAt(frm, X, Y)
+        Return Elements(frm).Last
+    End Function
+
+    Private Shared Function Elements(ByVal frm As frmSynoptic) As List(Of SynElement)
+        Return Field(Of IEnumerable)(frm, "colSynCtrl").Cast(Of SynElement).ToList
+    End Function
+
+    Private Shared Function Lines(ByVal frm As frmSynoptic) As List(Of clsLine)
+        Return Field(Of IEnumerable)(frm, "colLines").Cast(Of clsLine).ToList
+    End Function
+
+    ' The rows of the view in table Synoptic of the recipe database.
+    Private Function Rows(ByVal frm As frmSynoptic) As List(Of Synoptic)
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, moMain.FindRecipe("R" & msTag).RecipeID, "RecipeDatabase", "Synoptic")
+        Dim id As Integer = Field(Of Integer)(frm, "miSynopticID")
+        Return arl.Cast(Of Synoptic).Where(Function(r) r.SynopticID = id And r.Element <> "View").ToList
+    End Function
+
+    ' Runs Action while a timer hands each new window of this thread (message box, dialog) to OnForm.
+    Private Shared Sub WithDialogs(ByVal Action As Action, ByVal OnForm As Action(Of Form))
+        Dim handled As New HashSet(Of Form)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If f.InvokeRequired OrElse Not f.Visible OrElse f.IsMdiChild OrElse TypeOf f Is QuavovexMdiParent.frmMain OrElse handled.Contains(f) Then Continue For
+                                       handled.Add(f)
+                                       OnForm(f)
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            Action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ElementsOfEachKindArePlacedAndSaved()
+        Dim frm As frmSynoptic = NewView()
+        Dim buttons() As String = {"btnLpStat", "btnBarG", "btnPicture", "btnLabel", "btnTag", "btnVessel", "btnPump", "btnFilter", "btnValve", "btnFlowCtrl", "btnAddBtl"}
+        For i As Integer = 0 To buttons.Length - 1
+            Place(frm, buttons(i), 20 + 70 * i, 60)
+        Next
+        Assert.Equal({"BarGauge", "LoopStatus", "SynAddBtl", "SynFilter", "SynFlCtrl", "SynLabel", "SynPump", "SynTag", "SynValve", "SynVessel", "UserPic"},
+                     Rows(frm).Select(Function(r) r.Element).OrderBy(Function(s) s, StringComparer.Ordinal).ToArray)
+        Assert.All(Rows(frm), Sub(r) Assert.Equal(60, r.Y1))
+        Assert.Equal("Recipe: R" & msTag & " - Synoptic View 1", frm.Text)
+    End Sub
+    <Fact>
+    Public Sub LineIsDrawnAndItsColourWidthAndEndStyleChanged()
+        Dim frm As frmSynoptic = NewView()
+        Click(frm, "btnLine")
+        frm.MouseDownHandler(Mouse(100, 100))
+        frm.MouseMoveHandler(Mouse(300, 200))
+        frm.MouseUpHandler(Mouse(300, 200))
+        ClickAt(frm, 500, 400)                 ' a click without a drag leaves line mode
+        Dim oRow As Synoptic = Assert.Single(Rows(frm))
+        Assert.Equal({"Line", "100", "100", "300", "200", "1", "0", "Black"}, {oRow.Element, CStr(oRow.X1), CStr(oRow.Y1), CStr(oRow.X2), CStr(oRow.Y2), oRow.Param, oRow.Format, oRow.Color})
+
+        ClickAt(frm, 150, 101, MouseButtons.Right)   ' near its first segment: selected, line menu
+        Assert.True(Lines(frm).Single.Selected)
+        Click(frm, "mnuLineRed")
+        Click(frm, "mnuWidth3")
+        Click(frm, "mnuStyleArrow")
+        oRow = Assert.Single(Rows(frm))
+        Assert.Equal({"3", "1", "Red"}, {oRow.Param, oRow.Format, oRow.Color})
+        Field(Of ContextMenuStrip)(frm, "mnuLinePopup").Close()
+    End Sub
+
+    <Fact>
+    Public Sub ElementIsSelectedMovedAndResized()
+        Dim frm As frmSynoptic = NewView()
+        Dim el As SynElement = Place(frm, "btnTag", 50, 50)
+        ' Pressed, dragged by (30, 20) and released on the element itself.
+        Invoke(el, "OnMouseDown", Mouse(5, 5))
+        Invoke(el, "OnMouseMove", Mouse(35, 25))
+        Invoke(el, "OnMouseUp", Mouse(5, 5))
+        Assert.True(el.Selected)
+        Dim oRow As Synoptic = Assert.Single(Rows(frm))
+        Assert.Equal({80, 70}, {oRow.X1, oRow.Y1})
+        ' Its bottom right handle dragged by (40, 12).
+        Dim h As Control = el.Sizers(7)
+        Assert.True(h.Visible)
+        el.Sizers.MouseDownHandler(h, Mouse(2, 2))
+        el.Sizers.MouseMoveHandler(h, Mouse(40, 12))
+        el.Sizers.MouseUpHandler(h, Mouse(40, 12))
+        oRow = Assert.Single(Rows(frm))
+        Assert.Equal({80, 70, 120, 30}, {oRow.X1, oRow.Y1, oRow.X2, oRow.Y2})
+    End Sub
+End Class
