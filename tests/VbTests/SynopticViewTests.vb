@@ -2,6 +2,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports DbSetup
 Imports SynopticView
+Imports TrendView
 
 ' 005's synoptic view as the main window opens it, driven under Xvfb through the form's own
 ' controls and handlers. Each test makes its own recipe (names with "Syn" and a fresh tag).
@@ -157,5 +158,79 @@ Public Class SynopticViewTests
         el.Sizers.MouseUpHandler(h, Mouse(40, 12))
         oRow = Assert.Single(Rows(frm))
         Assert.Equal({80, 70, 120, 30}, {oRow.X1, oRow.Y1, oRow.X2, oRow.Y2})
+    End Sub
+    <Fact>
+    Public Sub PropertiesDialogSetsTheElementsLoopParameterAndColour()
+        Dim frm As frmSynoptic = NewView()
+        Dim el As SynElement = Place(frm, "btnTag", 50, 50)
+        el.Selected = True
+        WithDialogs(Sub() Click(frm, "mnuProperties"),
+                    Sub(f)
+                        Dim dlg As frmSetup = CType(f, frmSetup)
+                        dlg.LoopName = "Temperature"
+                        dlg.Param = "SP"
+                        dlg.Color = Drawing.Color.Teal
+                        dlg.Format = "0.00"
+                        Field(Of Button)(dlg, "btnOK").PerformClick()
+                    End Sub)
+        Dim oRow As Synoptic = Assert.Single(Rows(frm))
+        Assert.Equal({"SP", "0.00", "Teal"}, {oRow.Param, oRow.Format, oRow.Color})
+        Assert.Equal(CDec(el.LoopID), oRow.LoopID)
+        Assert.Equal("Temperature", el.LpName)
+    End Sub
+
+    <Fact>
+    Public Sub SelectedElementIsDeleted()
+        Dim frm As frmSynoptic = NewView()
+        Dim el As SynElement = Place(frm, "btnPump", 50, 50)
+        Place(frm, "btnValve", 200, 50)
+        el.Selected = True
+        Click(frm, "mnuDeleteCtrl")
+        Assert.Equal("SynValve", Assert.Single(Rows(frm)).Element)
+        Assert.DoesNotContain(el, frm.Controls.Cast(Of Control))
+    End Sub
+
+    <Fact>
+    Public Sub CopiedElementsAndLinePasteAsNewRows()
+        Dim frm As frmSynoptic = NewView()
+        Dim el As SynElement = Place(frm, "btnVessel", 50, 50)
+        Click(frm, "btnLine")
+        frm.MouseDownHandler(Mouse(300, 100))
+        frm.MouseMoveHandler(Mouse(400, 100))
+        frm.MouseUpHandler(Mouse(400, 100))
+        ClickAt(frm, 600, 400)
+        Lines(frm).Single.Selected = True
+        el.Selected = True
+        Click(frm, "mnuCopy")
+        Assert.StartsWith("NBS Synoptic Form|#SynVessel|", Clipboard.GetText)
+        Click(frm, "btnPaste")
+        Assert.Equal({"Line", "Line", "SynVessel", "SynVessel"}, Rows(frm).Select(Function(r) r.Element).OrderBy(Function(x) x).ToArray)
+        Assert.Equal(4, Rows(frm).Select(Function(r) r.RecordID).Distinct.Count)
+        Assert.Equal(2, Lines(frm).Count)
+    End Sub
+
+    <Fact>
+    Public Sub NewViewClosedUnderANameReopensFromTheMainWindowAsSaved()
+        Dim frm As frmSynoptic = NewView()
+        Place(frm, "btnFilter", 40, 80)
+        Click(frm, "btnLine")
+        frm.MouseDownHandler(Mouse(100, 300))
+        frm.MouseMoveHandler(Mouse(250, 350))
+        frm.MouseUpHandler(Mouse(250, 350))
+        WithDialogs(Sub() frm.Close(),
+                    Sub(f)
+                        Dim dlg As frmRenameView = CType(f, frmRenameView)
+                        dlg.Controls.OfType(Of TextBox).Single.Text = "Feed " & msTag
+                        dlg.AcceptButton.PerformClick()
+                    End Sub)
+        Assert.Contains("Feed " & msTag, moMain.SynopticViews.Select(Function(v) v.SynopticViewName))
+
+        Assert.Equal("", moMain.OpenSynoptic("Feed " & msTag))
+        Dim frm2 As frmSynoptic = Opened()
+        Assert.Equal("Recipe: R" & msTag & " - Feed " & msTag, frm2.Text)
+        Dim el As SynElement = Elements(frm2).Single
+        Assert.Equal({"SynFilter", "40", "80"}, {el.CtrlName, CStr(el.Left), CStr(el.Top)})
+        Dim ln As clsLine = Lines(frm2).Single
+        Assert.Equal({New Drawing.Point(100, 300), New Drawing.Point(250, 350)}, {ln.PStart, ln.PStop})
     End Sub
 End Class
