@@ -130,7 +130,7 @@ Public Class frmSetup
         If cmbLoops.SelectedIndex = 0 Then
             msLoop = "none"
             mbCancel = False
-            Me.Hide()
+            Me.Close()
             Exit Sub
         End If
         ' Each limit is parsed only after it passes the check, and a failure leaves the dialog
@@ -149,7 +149,7 @@ Public Class frmSetup
         End If
 
         mbCancel = False
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Function IsThisNumeric(ByVal Value As String) As Boolean
@@ -161,7 +161,7 @@ Public Class frmSetup
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' mbCancel is left as it is, so a first-time Cancel reports True.
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub cmbColor_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles cmbColor.DrawItem

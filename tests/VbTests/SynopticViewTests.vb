@@ -106,6 +106,54 @@ Public Class SynopticViewTests
         End Try
     End Sub
 
+    ' Closes a new view, giving it Name in the rename dialog it shows.
+    Private Shared Sub CloseAs(ByVal frm As frmSynoptic, ByVal Name As String)
+        WithDialogs(Sub() frm.Close(),
+                    Sub(f)
+                        Dim dlg As frmRenameView = CType(f, frmRenameView)
+                        dlg.Controls.OfType(Of TextBox).Single.Text = Name
+                        dlg.AcceptButton.PerformClick()
+                    End Sub)
+    End Sub
+
+    ' Sets the loop of the selected elements in the properties dialog (frmSetup).
+    Private Shared Sub SetLoop(ByVal frm As frmSynoptic, ByVal LoopName As String)
+        WithDialogs(Sub() Click(frm, "mnuProperties"),
+                    Sub(f)
+                        CType(f, frmSetup).LoopName = LoopName
+                        Field(Of Button)(f, "btnOK").PerformClick()
+                    End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ElementsOfARunningBatchShowTheLoopValuesOfItsCurrentStatusTable()
+        Dim frm As frmSynoptic = NewView()
+        Dim el As SynElement = Place(frm, "btnLpStat", 50, 50)
+        el.Selected = True
+        SetLoop(frm, "Temperature")
+        CloseAs(frm, "Live " & msTag)
+        Assert.Equal("", moMain.NewBatch("B" & msTag, "R" & msTag))
+        Assert.Equal("", moMain.OpenSynoptic("Live " & msTag))
+        frm = moMain.MdiChildren.OfType(Of frmSynoptic).Last
+
+        ' The batch data logger's part: the loop's row in the batch's current-status table.
+        Dim stat As DataTable = Field(Of Dictionary(Of String, DataTable))(moMain, "moCurrStat")("B" & msTag)
+        Dim oRow As DataRow = stat.NewRow
+        oRow("LoopID") = el.LoopID
+        oRow("PV") = 37.2!
+        oRow("SP") = 37.0!
+        oRow("Output") = 12.5!
+        oRow("Mode") = "Auto"
+        oRow("Units") = "C"
+        stat.Rows.Add(oRow)
+        Pump(2500)
+
+        el = Elements(frm).Single
+        Assert.Equal({"Temperature", "37.2", "37", "12.5", "Auto"}, {el.LpName, CStr(el.PV), CStr(el.SP), CStr(el.OU), el.Mode})
+        Assert.Equal("Batch: B" & msTag & " - Live " & msTag, frm.Text)
+        Assert.StartsWith("EFT:  0:00:0", Field(Of ToolStripStatusLabel)(frm, "lblEFT").Text)
+    End Sub
+
     <Fact>
     Public Sub ElementsOfEachKindArePlacedAndSaved()
         Dim frm As frmSynoptic = NewView()
@@ -217,12 +265,7 @@ Public Class SynopticViewTests
         frm.MouseDownHandler(Mouse(100, 300))
         frm.MouseMoveHandler(Mouse(250, 350))
         frm.MouseUpHandler(Mouse(250, 350))
-        WithDialogs(Sub() frm.Close(),
-                    Sub(f)
-                        Dim dlg As frmRenameView = CType(f, frmRenameView)
-                        dlg.Controls.OfType(Of TextBox).Single.Text = "Feed " & msTag
-                        dlg.AcceptButton.PerformClick()
-                    End Sub)
+        CloseAs(frm, "Feed " & msTag)
         Assert.Contains("Feed " & msTag, moMain.SynopticViews.Select(Function(v) v.SynopticViewName))
 
         Assert.Equal("", moMain.OpenSynoptic("Feed " & msTag))
