@@ -276,4 +276,56 @@ Public Class SynopticViewTests
         Dim ln As clsLine = Lines(frm2).Single
         Assert.Equal({New Drawing.Point(100, 300), New Drawing.Point(250, 350)}, {ln.PStart, ln.PStop})
     End Sub
+    ' Answers Mono's file dialog: the file name typed in, then its Open/Save button.
+    Private Shared Sub AnswerFileDialog(ByVal f As Form, ByVal FileName As String)
+        Dim controls = f.Controls.Cast(Of Control).ToList
+        controls.OfType(Of ComboBox).Single(Function(c) c.Text = "" And c.GetType Is GetType(ComboBox)).Text = FileName
+        controls.OfType(Of Button).Single(Function(b) b.Text = "Save" Or b.Text = "Open").PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub TemplateSavedFromOneViewOpensInAnother()
+        Dim frm As frmSynoptic = NewView()
+        Place(frm, "btnPump", 40, 60)
+        Place(frm, "btnTag", 140, 60)
+        Click(frm, "btnLine")
+        frm.MouseDownHandler(Mouse(100, 300))
+        frm.MouseMoveHandler(Mouse(250, 300))
+        frm.MouseUpHandler(Mouse(250, 300))
+        Dim sFile As String = Path.Combine(Path.GetTempPath, msTag & ".stp")
+        WithDialogs(Sub() Click(frm, "mnuSaveTmpAs"), Sub(f) AnswerFileDialog(f, sFile))
+        Assert.StartsWith("NBS Synoptic Form|#SynPump|", File.ReadAllText(sFile))
+
+        Assert.Equal("", moMain.NewSynoptic())
+        Dim frm2 As frmSynoptic = Opened()
+        Place(frm2, "btnValve", 300, 300)           ' replaced by the template's elements
+        WithDialogs(Sub() Click(frm2, "mnuOpenTmp"), Sub(f) AnswerFileDialog(f, sFile))
+        Assert.Equal({"Line", "SynPump", "SynTag"}, Rows(frm2).Select(Function(r) r.Element).OrderBy(Function(x) x).ToArray)
+        Assert.Equal({40, 60}, {Elements(frm2).First.Left, Elements(frm2).First.Top})
+        Assert.Equal(3, Rows(frm).Count)
+    End Sub
+
+    <Fact>
+    Public Sub ViewIsPrintedToThePdfPrinterAndCopiedAsAPicture()
+        Dim frm As frmSynoptic = NewView()
+        Place(frm, "btnVessel", 40, 60)
+        Dim sOut As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim tStart As Date = Now.AddSeconds(-1)
+        WithDialogs(Sub() Field(Of Button)(frm, "btnPrint").PerformClick(),
+                    Sub(f) f.Controls.OfType(Of Button).Single(Function(b) b.Text = "OK").PerformClick())
+        Dim t As Date = Now.AddSeconds(20)
+        Do While Now < t AndAlso Not Directory.GetFiles(sOut, "*.pdf").Any(Function(p) File.GetLastWriteTime(p) > tStart And New FileInfo(p).Length > 1000)
+            Threading.Thread.Sleep(200)
+        Loop
+        Assert.Contains(Directory.GetFiles(sOut, "*.pdf"), Function(p) File.GetLastWriteTime(p) > tStart)
+
+        Clipboard.Clear()
+        Assert.False(Clipboard.ContainsImage)
+        Field(Of Button)(frm, "btnCopy").PerformClick()
+        Assert.True(Clipboard.ContainsImage)
+        ' The picture is the view between the tool strip and the status strip.
+        Dim img As Drawing.Bitmap = Field(Of Drawing.Bitmap)(frm, "memImage")
+        Assert.Equal(frm.ClientSize.Width, img.Width)
+        Assert.Equal(Drawing.Color.White.ToArgb, img.GetPixel(300, 300).ToArgb)
+    End Sub
 End Class
