@@ -53,7 +53,7 @@ Partial Public Class frmMain
     End Sub
 
     ' The menu lists the views each time it opens.
-    Private Sub mnuSynoptic_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSynoptic.DropDownOpening
+    Private Sub mnuSynoptic_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView.DropDownOpening
         mnuSynoptic.DropDownItems.Clear()
         For Each oView As Synoptic In SynopticViews()
             mnuSynoptic.DropDownItems.Add(oView.SynopticViewName, Nothing, AddressOf mnuSynopticView_Click)
