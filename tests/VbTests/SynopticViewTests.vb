@@ -328,4 +328,20 @@ Public Class SynopticViewTests
         Assert.Equal(frm.ClientSize.Width, img.Width)
         Assert.Equal(Drawing.Color.White.ToArgb, img.GetPixel(300, 300).ToArgb)
     End Sub
+    <Fact>
+    Public Sub ViewOfARecipeInUseByABatchIsReadOnly()
+        Dim frm As frmSynoptic = NewView()
+        Place(frm, "btnPump", 40, 60)
+        CloseAs(frm, "Used " & msTag)
+        Assert.Equal("", moMain.NewBatch("B" & msTag, "R" & msTag))
+        Assert.Equal("", moMain.OpenRecipe("R" & msTag))
+        Assert.Equal("", moMain.OpenSynoptic("Used " & msTag))
+        frm = Opened()
+        Assert.EndsWith(" (ReadOnly)", frm.Text)
+        Assert.False(Field(Of ToolStrip)(frm, "ToolStrip1").Enabled)
+        Field(Of ToolStripButton)(frm, "btnValve").Checked = True
+        Click(frm, "btnValve")
+        ClickAt(frm, 200, 200)
+        Assert.Equal("SynPump", Assert.Single(Rows(frm)).Element)
+    End Sub
 End Class
