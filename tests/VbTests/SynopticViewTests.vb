@@ -3,6 +3,7 @@ Imports System.Windows.Forms
 Imports DbSetup
 Imports SynopticView
 Imports TrendView
+Imports ProgramView
 
 ' 005's synoptic view as the main window opens it, driven under Xvfb through the form's own
 ' controls and handlers. Each test makes its own recipe (names with "Syn" and a fresh tag).
@@ -206,6 +207,21 @@ Public Class SynopticViewTests
         el.Sizers.MouseUpHandler(h, Mouse(40, 12))
         oRow = Assert.Single(Rows(frm))
         Assert.Equal({80, 70, 120, 30}, {oRow.X1, oRow.Y1, oRow.X2, oRow.Y2})
+
+        ' A line's end handle dragged by (20, 10) moves that end.
+        Click(frm, "btnLine")
+        frm.MouseDownHandler(Mouse(300, 300))
+        frm.MouseMoveHandler(Mouse(400, 350))
+        frm.MouseUpHandler(Mouse(400, 350))
+        ClickAt(frm, 600, 500)
+        ClickAt(frm, 320, 300)
+        Dim sizers As clsSizerControl = Field(Of clsSizerControl)(Lines(frm).Single, "moSizer")
+        Assert.True(sizers(7).Visible)
+        sizers.MouseDownHandler(sizers(7), Mouse(2, 2))
+        sizers.MouseMoveHandler(sizers(7), Mouse(20, 10))
+        sizers.MouseUpHandler(sizers(7), Mouse(20, 10))
+        oRow = Rows(frm).Single(Function(r) r.Element = "Line")
+        Assert.Equal({300, 300, 420, 360}, {oRow.X1, oRow.Y1, oRow.X2, oRow.Y2})
     End Sub
     <Fact>
     Public Sub PropertiesDialogSetsTheElementsLoopParameterAndColour()
