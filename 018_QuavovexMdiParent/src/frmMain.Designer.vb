@@ -31,6 +31,7 @@ Partial Class frmMain
         Me.mnuView = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuDataLog = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuSynoptic = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuTrend = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -86,7 +87,7 @@ Partial Class frmMain
         '
         'mnuView
         '
-        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuSynoptic})
+        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuTrend, Me.mnuSynoptic})
         Me.mnuView.Name = "mnuView"
         Me.mnuView.Text = "&View"
         '
@@ -96,6 +97,9 @@ Partial Class frmMain
         Me.mnuDataLog.Text = "&DataLog"
         Me.mnuSynoptic.Name = "mnuSynoptic"
         Me.mnuSynoptic.Text = "&Synoptic"
+        Me.mnuTrend.Name = "mnuTrend"
+        Me.mnuTrend.Text = "&Trend"
+        Me.mnuTrend.DropDownItems.Add("&New Trend View")
         '
         'frmMain
         '
@@ -125,4 +129,5 @@ Partial Class frmMain
     Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDataLog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuSynoptic As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuTrend As System.Windows.Forms.ToolStripMenuItem
 End Class
