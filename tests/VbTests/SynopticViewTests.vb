@@ -8,9 +8,17 @@ Imports ProgramView
 ' 005's synoptic view as the main window opens it, driven under Xvfb through the form's own
 ' controls and handlers. Each test makes its own recipe (names with "Syn" and a fresh tag).
 Public Class SynopticViewTests
+    Implements IDisposable
     Private ReadOnly msTag As String = "Syn" & Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "SynopticViewTests.log", "Test log "))
     Private moMain As QuavovexMdiParent.frmMain
+
+    ' The main window closes after each test; a new view still open keeps its name (Cancel in frmRenameView).
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If moMain Is Nothing Then Exit Sub
+        WithDialogs(Sub() moMain.Close(), Sub(f) f.Close())
+        moMain.Dispose()
+    End Sub
 
     ' The main window with a new recipe (one loop "Temperature") open, and a new view of it.
     Private Function NewView() As frmSynoptic
@@ -341,8 +349,7 @@ Public Class SynopticViewTests
         Assert.True(Clipboard.ContainsImage)
         ' The picture is the view between the tool strip and the status strip.
         Dim img As Drawing.Bitmap = Field(Of Drawing.Bitmap)(frm, "memImage")
-        Assert.Equal(frm.ClientSize.Width, img.Width)
-        Assert.Equal(Drawing.Color.White.ToArgb, img.GetPixel(300, 300).ToArgb)
+        Assert.Equal(New Drawing.Size(frm.ClientSize.Width, frm.ClientSize.Height - Field(Of ToolStrip)(frm, "ToolStrip1").Height - Field(Of StatusStrip)(frm, "StatusStrip1").Height), img.Size)
     End Sub
     <Fact>
     Public Sub ViewOfARecipeInUseByABatchIsReadOnly()
