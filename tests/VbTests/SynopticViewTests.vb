@@ -7,7 +7,6 @@ Imports ProgramView
 
 ' 005's synoptic view as the main window opens it, driven under Xvfb through the form's own
 ' controls and handlers. Each test makes its own recipe (names with "Syn" and a fresh tag).
-<Collection("Main window screens")>
 Public Class SynopticViewTests
     Implements IDisposable
     Private ReadOnly msTag As String = "Syn" & Guid.NewGuid.ToString("N").Substring(0, 8)

@@ -6,7 +6,6 @@ Imports TrendView
 
 ' TrendView's jobs (013) on trend views that the main window opens, under Xvfb, against the SQL
 ' Server stand-in (stubs/start). Each test makes its own recipe and running batch.
-<Collection("Main window screens")>
 Partial Public Class TrendViewTests
     Private ReadOnly msTag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "TrendViewTests.log", "Test log "))
