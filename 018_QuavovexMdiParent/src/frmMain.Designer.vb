@@ -32,6 +32,7 @@ Partial Class frmMain
         Me.mnuDataLog = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuSynoptic = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuTrend = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuLoops = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -87,7 +88,7 @@ Partial Class frmMain
         '
         'mnuView
         '
-        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuTrend, Me.mnuSynoptic})
+        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuLoops, Me.mnuTrend, Me.mnuSynoptic})
         Me.mnuView.Name = "mnuView"
         Me.mnuView.Text = "&View"
         '
@@ -100,6 +101,11 @@ Partial Class frmMain
         Me.mnuTrend.Name = "mnuTrend"
         Me.mnuTrend.Text = "&Trend"
         Me.mnuTrend.DropDownItems.Add("&New Trend View")
+        '
+        'mnuLoops
+        '
+        Me.mnuLoops.Name = "mnuLoops"
+        Me.mnuLoops.Text = "&Loops"
         '
         'frmMain
         '
@@ -130,4 +136,5 @@ Partial Class frmMain
     Friend WithEvents mnuDataLog As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuSynoptic As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTrend As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuLoops As System.Windows.Forms.ToolStripMenuItem
 End Class
