@@ -30,6 +30,7 @@ Partial Class frmMain
         Me.mnuBatchStop = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuView = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuDataLog = New System.Windows.Forms.ToolStripMenuItem
+        Me.mnuSynoptic = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuTrend = New System.Windows.Forms.ToolStripMenuItem
         Me.mnuLoops = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
@@ -87,7 +88,7 @@ Partial Class frmMain
         '
         'mnuView
         '
-        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuLoops, Me.mnuTrend})
+        Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuDataLog, Me.mnuLoops, Me.mnuTrend, Me.mnuSynoptic})
         Me.mnuView.Name = "mnuView"
         Me.mnuView.Text = "&View"
         '
@@ -95,6 +96,8 @@ Partial Class frmMain
         '
         Me.mnuDataLog.Name = "mnuDataLog"
         Me.mnuDataLog.Text = "&DataLog"
+        Me.mnuSynoptic.Name = "mnuSynoptic"
+        Me.mnuSynoptic.Text = "&Synoptic"
         Me.mnuTrend.Name = "mnuTrend"
         Me.mnuTrend.Text = "&Trend"
         Me.mnuTrend.DropDownItems.Add("&New Trend View")
@@ -131,6 +134,7 @@ Partial Class frmMain
     Friend WithEvents mnuBatchStop As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuView As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDataLog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSynoptic As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTrend As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuLoops As System.Windows.Forms.ToolStripMenuItem
 End Class
