@@ -75,7 +75,7 @@ Public Class frmMain
             oSql = moDB.DeleteDb(oRecipe.RecipeID, RecipeDB, sTable)
             If oSql.SqlError <> SqlInformation.SqlExceptionType.Success Then Return oSql.ExceptionMessage
         Next
-        oSql = moDB.DeleteDb(oRecipe, RecipeDB, "Recipe")
+        oSql = DeleteRecipeRow(oRecipe)
         If oSql.SqlError <> SqlInformation.SqlExceptionType.Success Then Return oSql.ExceptionMessage
 
         If msDBType = "Recipe" And msDBName = RecipeName Then
@@ -198,8 +198,7 @@ Public Class frmMain
     End Sub
 
     Public Function FindRecipe(ByVal RecipeName As String) As Recipe
-        Dim arl As New ArrayList
-        moDB.GetDb(arl, RecipeDB, "Recipe")
+        Dim arl As ArrayList = LiveRecipes()
         For Each oRecipe As Recipe In arl
             If oRecipe.RecipeName = RecipeName Then Return oRecipe
         Next
@@ -242,8 +241,7 @@ Public Class frmMain
 
     ' The recipe and batch lists are read each time the menu opens.
     Private Sub mnuLists_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuRecipe.DropDownOpening, mnuBatch.DropDownOpening
-        Dim arl As New ArrayList
-        moDB.GetDb(arl, RecipeDB, "Recipe")
+        Dim arl As ArrayList = LiveRecipes()
         FillMenu(mnuRecipeOpen, arl, "RecipeName", AddressOf mnuRecipeOpen_Click)
         FillMenu(mnuRecipeDelete, arl, "RecipeName", AddressOf mnuRecipeDelete_Click)
         FillMenu(mnuBatchNew, arl, "RecipeName", AddressOf mnuBatchNew_Click)
@@ -291,6 +289,7 @@ Public Class frmMain
 
     Private Sub mnuView_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView.DropDownOpening
         mnuDataLog.Enabled = msDBType = "Batch"
+        mnuSynoptic.Enabled = msDBType <> ""
     End Sub
 
     Private Sub mnuDataLog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDataLog.Click
