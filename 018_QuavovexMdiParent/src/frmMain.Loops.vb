@@ -35,35 +35,10 @@ Partial Public Class frmMain
         End Select
     End Sub
 
-    ''' <summary>
-    ''' Brings what depends on a running batch's loops up to date: its current-status table gets a
-    ''' row for each active loop (a new loop starts with Bad quality) under its alias, and loses the
-    ''' rows of removed loops; the other loops keep their values.
-    ''' </summary>
+    ' A running batch's logger rebuilds its current-status table from the loops and sends their
+    ' initial setpoints.
     Private Sub LoopsChanged(ByVal BatchName As String)
-        If Not moCurrStat.ContainsKey(BatchName) Then Exit Sub
-        Dim dtStat As DataTable = moCurrStat(BatchName)
-        Dim dtLoops As New DataTable
-        If moDB.GetDb(False, dtLoops, BatchName, "Loops").SqlError <> DbSetup.SqlInformation.SqlExceptionType.Success Then Exit Sub
-        For Each drStat As DataRow In dtStat.Select()
-            If dtLoops.Select("LoopID = " & drStat("LoopID").ToString).Length = 0 Then dtStat.Rows.Remove(drStat)
-        Next
-        For Each drLoop As DataRow In dtLoops.Rows
-            Dim drFound() As DataRow = dtStat.Select("LoopID = " & drLoop("LoopID").ToString)
-            If drFound.Length = 0 Then
-                Dim drNew As DataRow = dtStat.NewRow
-                drNew("LoopID") = drLoop("LoopID")
-                drNew("Quality") = "Bad"
-                drNew("PV") = 0.0
-                drNew("SP") = 0.0
-                drNew("Output") = 0.0
-                drNew("Units") = ""
-                drNew("Mode") = "Off"
-                dtStat.Rows.Add(drNew)
-                drFound = New DataRow() {drNew}
-            End If
-            drFound(0)("Loop Name") = drLoop("AliasName")
-        Next
+        If moCurrStat.ContainsKey(BatchName) Then RefreshLogger(BatchName)
     End Sub
 
 End Class

@@ -93,9 +93,8 @@ Partial Public Class frmMain
     ' A user loop block changed the loops, so the running batch's status table starts afresh with
     ' them. A closing view has saved its view row.
     Private Sub Program_ParentNotify(ByVal Sender As Object, ByVal e As ProgramView.ChildFormEventArgs)
-        If e.Text = "Loops Table Changed" AndAlso moCurrStat.ContainsKey(e.BatchName) Then
-            moCurrStat.Remove(e.BatchName)
-            StartBatch(e.BatchName)
+        If e.Text = "Loops Table Changed" Then
+            LoopsChanged(e.BatchName)
         ElseIf e.Text = "Program Closing" Then
             FillProgramMenu()
         End If

@@ -330,14 +330,13 @@ Public Class ProgramViewTests
     End Sub
 
     <Fact>
-    Public Sub BatchOpensTheRecipesViewAndAUserLoopRestartsItsStatusTable()
+    Public Sub BatchOpensTheRecipesViewAndAUserLoopJoinsItsStatusTable()
         Dim frm = NewView()
         Place(frm, "btnAdd", 40, 60)
         CloseView(frm, "Dosing")
         Dim sBatch = "B" & msRecipe
         Assert.Equal("", moMain.NewBatch(sBatch, msRecipe))
         Dim status = CType(GetType(QuavovexMdiParent.frmMain).GetField("moCurrStat", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(moMain), Dictionary(Of String, DataTable))
-        Dim before = status(sBatch)
 
         frm = OpenView("Dosing")
         Assert.Equal("Add", Assert.Single(Blocks(frm)).Element)
@@ -349,7 +348,7 @@ Public Class ProgramViewTests
         Dim arl As New ArrayList
         moDB.GetDb(arl, sBatch, "Loops")
         Assert.Contains(arl.Cast(Of Loops), Function(l) l.AliasName = "Antifoam")
-        Assert.NotSame(before, status(sBatch))
+        Assert.Single(status(sBatch).Select("[Loop Name] = 'Antifoam'"))
         Assert.Empty(moMessages)
     End Sub
 
