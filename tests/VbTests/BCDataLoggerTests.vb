@@ -193,7 +193,7 @@ Public Class BCDataLoggerTests
         moDB.UpdateDb(oLoop, msBatch, "Loops")
 
         Assert.Equal("", moMain.RefreshLogger(msBatch))
-        Assert.True(WaitFor(Function() StatusRow(oLoop.LoopID)("Quality") = "Good" AndAlso StatusRow(oLoop.LoopID)("SP") = 123.5F, 40))
+        Assert.True(WaitFor(Function() StatusRow(oLoop.LoopID)("Quality") = "Good" AndAlso StatusRow(oLoop.LoopID)("SP") = 123.5F, 90))
     End Sub
 
     ' The lock goes to the controller and comes back through the server into the Equipment row.

@@ -147,6 +147,10 @@ Public Class SynopticViewTests
 
         ' The batch data logger's part: the loop's row in the batch's current-status table.
         Dim stat As DataTable = Field(Of Dictionary(Of String, DataTable))(moMain, "moCurrStat")("B" & msTag)
+        moMain.BatchLogger("B" & msTag)
+        For Each drOld As DataRow In stat.Select("LoopID = " & el.LoopID)
+            stat.Rows.Remove(drOld)
+        Next
         Dim oRow As DataRow = stat.NewRow
         oRow("LoopID") = el.LoopID
         oRow("PV") = 37.2!
