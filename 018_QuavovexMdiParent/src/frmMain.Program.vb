@@ -90,8 +90,8 @@ Partial Public Class frmMain
         Report(NewProgramView())
     End Sub
 
-    ' A user loop block changed the loops, so the running batch's status table starts afresh with
-    ' them. A closing view has saved its view row.
+    ' A user loop block changed the loops, so a running batch's logger is rebuilt with them. A
+    ' closing view has saved its view row.
     Private Sub Program_ParentNotify(ByVal Sender As Object, ByVal e As ProgramView.ChildFormEventArgs)
         If e.Text = "Loops Table Changed" Then
             LoopsChanged(e.BatchName)
