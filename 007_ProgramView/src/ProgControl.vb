@@ -1703,6 +1703,12 @@ Public Class ProgControl
 #End Region
 
 #Region "Child Text Change methods"
+    ' Mono raises no TextChanged when an item of a DropDownList is picked, so for these elements
+    ' the pick itself marks the loop as changed.
+    Private Sub cmbA_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbA.SelectionChangeCommitted
+        If msElement = "SetPt" Or msElement = "PGain" Or msElement = "IGain" Or msElement = "Mode" Then mbDirty = True
+    End Sub
+
     Private Sub cmbA_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbA.TextChanged
         miIndexA = cmbA.SelectedIndex
         mbDirty = True

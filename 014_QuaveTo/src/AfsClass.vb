@@ -580,7 +580,7 @@ Public Class AfsClass
                     Dim tHandle2 As New DEVICEHANDLE
                     tHandle2.Field = i
                     AddItem(0 + tempIndex, Devices(curDevice).name & "." & DeviceLoops(curDevice).Loops(p).name & "." & Items(PV).ID, _
-                            1, Items(PV).Value, OPCQuality.GOOD, Date.Now(), 1000)
+                            1, Items(PV).Value, OPCQuality.NOT_CONNECTED, Date.Now(), 1000)
                     ''From the XML file the update rates are set.  The tag where PV is the being used as the example only the example 
                     ''tag needs to be maintained this case once the four tags have been setup.
                     tHandle2.LoopIndex = PV

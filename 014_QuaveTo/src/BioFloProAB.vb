@@ -416,7 +416,7 @@ Public Class BioFloProAB
                         thand.Field = loopcnt
                         AddItem(0 + TagHandle, Devices(CurrentDevice).name & "." & DeviceLoops(CurrentDevice).Loops(curLoop).name & "." & Items(PV).ID, 1, _
                                 Items(PV).Value, _
-                                (OPC_QUALITY_GOOD Or OPC_LIMIT_OK), System.DateTime.Now, 1000) ' Underlying cache of device handles
+                                OPCQuality.NOT_CONNECTED, System.DateTime.Now, 1000) ' Underlying cache of device handles
                         thand.LoopIndex = PV
                         thand.device = CurrentDevice
                         thand.ID = Devices(CurrentDevice).ID

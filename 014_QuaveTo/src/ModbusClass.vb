@@ -773,7 +773,7 @@ LoadFail:
 
                         ' Item names are device, loop and item ID joined by dots, for example
                         ' Oven1.Zone1.PV.
-                        AddItem(0 + i, Devices(j).name & "." & DeviceLoops(j).Loops(loopnum).name & "." & Items(PV).ID, OPCAccessRights.OPC_READABLE, Items(PV).Value, OPCQuality.GOOD, Date.Now, 1000)
+                        AddItem(0 + i, Devices(j).name & "." & DeviceLoops(j).Loops(loopnum).name & "." & Items(PV).ID, OPCAccessRights.OPC_READABLE, Items(PV).Value, OPCQuality.NOT_CONNECTED, Date.Now, 1000)
 
                         PvHandle.LoopIndex = PV
                         PvHandle.device = j

@@ -9,12 +9,19 @@ Partial Public Class frmMain
     ' below wait for it where they need it.
     Private moLoggers As New Dictionary(Of String, Task(Of BCDataLogger.clsBatchDataLogger))
 
-    ''' <summary>Starts the logger of a running batch, over its current-status table.</summary>
-    Public Function StartLogger(ByVal BatchName As String) As String
+    ''' <summary>
+    ''' Starts the logger of a running batch, over its current-status table. A new batch's logger
+    ''' then sends the loops' initial setpoints, on its own thread.
+    ''' </summary>
+    Public Function StartLogger(ByVal BatchName As String, Optional ByVal SendInitialSetpoints As Boolean = False) As String
         If Not moCurrStat.ContainsKey(BatchName) Then Return "The batch '" & BatchName & "' is not running."
         If moLoggers.ContainsKey(BatchName) Then Return ""
         Dim dtStat As DataTable = moCurrStat(BatchName)
-        moLoggers.Add(BatchName, Task.Factory.StartNew(Function() New BCDataLogger.clsBatchDataLogger(BatchName, dtStat, moErrLog, moGV), TaskCreationOptions.LongRunning))
+        moLoggers.Add(BatchName, Task.Factory.StartNew(Function()
+                                                           Dim oLogger As New BCDataLogger.clsBatchDataLogger(BatchName, dtStat, moErrLog, moGV)
+                                                           If SendInitialSetpoints Then oLogger.SendInitialSetpoints()
+                                                           Return oLogger
+                                                       End Function, TaskCreationOptions.LongRunning))
         Return ""
     End Function
 

@@ -7,6 +7,8 @@ Partial Public Class frmMain
     ''' <summary>Opens the Loops window of the open recipe or batch as a child window.</summary>
     Public Function ShowLoops() As String
         If msDBType = "" Then Return "Open a recipe or a batch first."
+        ' A starting logger writes the batch's loop rows back, so the window waits until it has started.
+        BatchLogger(msDBName)
         If moLoops Is Nothing Then
             moLoops = New SelLoops.frmSelLoops(msDBName, msDBType, moErrLog)
             If moBatch IsNot Nothing Then moLoops.DisplayDecimalEFT = moBatch.DisplayDecimalHours

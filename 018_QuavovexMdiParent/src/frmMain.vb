@@ -132,7 +132,7 @@ Public Class frmMain
         oRecipe.UsedInBatch = True
         moDB.UpdateDb(oRecipe, RecipeDB, "Recipe")
 
-        StartBatch(BatchName)
+        StartBatch(BatchName, True)
         Return OpenBatch(BatchName)
     End Function
 
@@ -188,13 +188,14 @@ Public Class frmMain
         moDataLog.Activate()
     End Sub
 
-    ' A running batch gets its current-status table.
-    Private Sub StartBatch(ByVal BatchName As String)
+    ' A running batch gets its current-status table and its logger; only a new batch's logger
+    ' sends the initial setpoints (those of a batch taken up again may have been changed since).
+    Private Sub StartBatch(ByVal BatchName As String, Optional ByVal IsNew As Boolean = False)
         If moCurrStat.ContainsKey(BatchName) Then Exit Sub
         Dim dtStat As New DataTable
         moDB.CreateCurrentStatusDT(dtStat)
         moCurrStat.Add(BatchName, dtStat)
-        StartLogger(BatchName)
+        StartLogger(BatchName, IsNew)
     End Sub
 
     Public Function FindRecipe(ByVal RecipeName As String) As Recipe

@@ -16,6 +16,7 @@ Public Class BCDataLoggerTests
 
     Public Sub New()
         RunServerExe(Path.Combine(BinDir, "NBSMODBUS.exe"), "/RegServer")
+        Assert.Equal("", moMain.StartUp())
         Assert.Equal("", moMain.NewRecipe("R" & msBatch))
         moRecipe = moMain.FindRecipe("R" & msBatch)
     End Sub
@@ -51,9 +52,10 @@ Public Class BCDataLoggerTests
     End Function
 
     ' A recipe loop: with a controller, its loop Item ("Dev.Loop"), else a user loop.
-    Private Function AddLoop(ByVal AliasName As String, Optional ByVal EqID As Decimal = 0, Optional ByVal Item As String = "") As Loops
+    Private Function AddLoop(ByVal AliasName As String, Optional ByVal EqID As Decimal = 0, Optional ByVal Item As String = "", Optional ByVal InitialSetpoint As Single? = Nothing) As Loops
         Dim oLoop As New Loops
         oLoop.AliasName = AliasName
+        oLoop.InitialSetpoint = InitialSetpoint
         oLoop.LoopName = If(Item = "", AliasName, Item.Split("."c)(1))
         oLoop.RecipeID = moRecipe.RecipeID
         If EqID > 0 Then
@@ -184,16 +186,31 @@ Public Class BCDataLoggerTests
         Assert.True(WaitFor(Function() StatusRow(iLoop)("Quality") = "Good" AndAlso StatusRow(iLoop)("SP") = 7.25F, 40))
     End Sub
 
-    <Fact(Skip:="Passes alone; after the other logger tests the setpoint does not come back within 90 s, not yet found why")>
+    ' The controller keeps its setpoints between test runs, so each run sends a new value.
+    <Fact>
+    Public Sub NewBatchSendsTheInitialSetpoints()
+        Dim fSP As Single = New Random().Next(10, 99) + 0.5F
+        AddLoop("Foam2", AddController("MOD_2", "QUAVOVEX.NBSMODBUS"), "MOD_2.Foam", fSP)
+        Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        Dim iLoop As Decimal = BatchLoop("Foam2")
+
+        Assert.True(WaitFor(Function() StatusRow(iLoop)("Quality") = "Good" AndAlso StatusRow(iLoop)("SP") = fSP, 60))
+    End Sub
+
+    ' The loop is changed once the logger has started, as the Loops window waits for it: a starting
+    ' logger writes the loop rows it read back.
+    <Fact>
     Public Sub InitialSetpointIsSentWhenTheLoopsChange()
         AddLoop("Agit2", AddController("MOD_2", "QUAVOVEX.NBSMODBUS"), "MOD_2.Agit")
         Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        Assert.NotNull(moMain.BatchLogger(msBatch))
+        Dim fSP As Single = New Random().Next(101, 200) + 0.5F
         Dim oLoop As Loops = Rows("Loops").Cast(Of Loops).Single
-        oLoop.InitialSetpoint = 123.5F
+        oLoop.InitialSetpoint = fSP
         moDB.UpdateDb(oLoop, msBatch, "Loops")
 
         Assert.Equal("", moMain.RefreshLogger(msBatch))
-        Assert.True(WaitFor(Function() StatusRow(oLoop.LoopID)("Quality") = "Good" AndAlso StatusRow(oLoop.LoopID)("SP") = 123.5F, 90))
+        Assert.True(WaitFor(Function() StatusRow(oLoop.LoopID)("Quality") = "Good" AndAlso StatusRow(oLoop.LoopID)("SP") = fSP, 60))
     End Sub
 
     ' The lock goes to the controller and comes back through the server into the Equipment row.

@@ -76,6 +76,35 @@ Public Class QuavovexMdiParentTests
         Assert.NotEqual("", frm.StopBatch())
     End Sub
 
+    ' The DataLog window of a running batch takes up, at its timer's tick (every minute; here
+    ' sooner), the rows logged since it opened.
+    <Fact>
+    Public Sub RunningBatchsDataLogShowsTheRowsLoggedSinceItOpened()
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("en-US")
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        frm.Show()
+        Assert.Equal("", frm.NewBatch("B" & msTag, MakeRecipe(frm).RecipeName))
+        frm.ShowDataLog()
+        Dim dl As DataLog.DataLogFrm = frm.MdiChildren.OfType(Of DataLog.DataLogFrm).Single
+        Dim Member = Function(Name As String) GetType(DataLog.DataLogFrm).GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dl)
+        Dim grid = CType(Member("dgvDataLog"), Windows.Forms.DataGridView)
+        Assert.Equal(0, grid.Rows.Count)
+
+        ' The screen shows the rows after the batch's start, which it compares by whole seconds.
+        Threading.Thread.Sleep(1100)
+        Dim oLoop As Loops = Assert.Single(Rows("B" & msTag, "Loops").Cast(Of Loops))
+        moDB.AddDb(New DbSetup.DataLog With {.LoopID = oLoop.LoopID, .Datetime = Now, .PV = 36.5F, .SP = 37, .Output = 50, .Mode = "Auto", .Units = "C"}, "B" & msTag, "DataLog")
+        CType(Member("Timer1"), Windows.Forms.Timer).Interval = 500
+        Dim dEnd As Date = Now.AddSeconds(10)
+        Do While grid.Rows.Count = 0 And Now < dEnd
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Assert.Equal(36.5, CDbl(Assert.Single(grid.Rows.Cast(Of Windows.Forms.DataGridViewRow)).Cells("PV").Value))
+        Assert.Equal("", frm.StopBatch())
+        frm.Dispose()
+    End Sub
+
     <Fact>
     Public Sub BatchNameThatExistsIsRefused()
         Dim frm As QuavovexMdiParent.frmMain = StartMain()
