@@ -72,6 +72,18 @@ Public Class ProgramViewTests
         cmb.SelectedIndex = cmb.Items.IndexOf(Item)
     End Sub
 
+    ' An item picked from the open drop-down list with the mouse, as its list box takes the click.
+    Private Shared Sub ClickListItem(ByVal cmb As ComboBox, ByVal Item As String)
+        cmb.DroppedDown = True
+        Pump(100)
+        Dim lst = CType(GetType(ComboBox).GetField("listbox_ctrl", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(cmb), Control)
+        Dim r = CType(lst.GetType().GetMethod("GetItemDisplayRectangle", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lst, New Object() {cmb.Items.IndexOf(Item), 0}), Drawing.Rectangle)
+        For Each sKind As String In {"Move", "Down", "Up"}
+            Mouse(lst, sKind, r.X + 5, r.Y + r.Height \ 2)
+        Next
+        Pump(100)
+    End Sub
+
     Private Shared Sub Mouse(ByVal ctl As Control, ByVal Kind As String, ByVal X As Integer, ByVal Y As Integer, Optional ByVal Button As MouseButtons = MouseButtons.Left)
         Raise(ctl, "OnMouse" & Kind, New MouseEventArgs(Button, 1, X, Y, 0))
     End Sub
@@ -237,6 +249,48 @@ Public Class ProgramViewTests
         Assert.Equal({"10", "2"}, {Row(lim).Param1, Row(lim).Param2})
         Assert.Equal({"5", "2"}, {Row(pwm).Param1, Row(pwm).Param2})
         Assert.Equal("0.5", Row(tot).Param1)
+    End Sub
+
+    ' A SetPt block's loop picked from its list with the mouse is saved, and the batch made from the
+    ' recipe writes the block's input to the controller's setpoint (a new value each run, as the
+    ' controller keeps its setpoints).
+    <Fact>
+    Public Sub SetPtLoopPickedFromTheListIsSavedAndTheBatchWritesIt()
+        Dim p = Process.Start(New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin", "NBSMODBUS.exe") & " /RegServer") With {.UseShellExecute = False})
+        Assert.True(p.WaitForExit(30000))
+        moDB.AddDb(New Equipment With {.EquipmentName = "MOD_1", .OPCServerName = "QUAVOVEX.NBSMODBUS", .Description = "NBS Controller", .RecipeID = moRecipe.RecipeID}, "RecipeDatabase", "Equipment")
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, moRecipe.RecipeID, "RecipeDatabase", "Equipment")
+        moDB.AddDb(New Loops With {.AliasName = "DO1", .LoopName = "DO", .RecipeID = moRecipe.RecipeID, .InActive = False, .EquipmentID = arl.Cast(Of Equipment).Single.EquipmentID,
+                   .OPCServerTagPV = "MOD_1.DO.PV", .OPCServerTagSP = "MOD_1.DO.SP", .OPCServerTagOUT = "MOD_1.DO.OU", .OPCServerTagMODE = "MOD_1.DO.Mode", .OPCServerTagUNITS = "MOD_1.DO.Units"}, "RecipeDatabase", "Loops")
+        Dim fSP As Single = New Random().Next(20, 80) + 0.5F
+        Dim frm = NewView()
+        Dim inp = Place(frm, "btnInp", 40, 60)
+        Dim ctlSP = Place(frm, "btnSP", 240, 60)
+        Link(frm, inp, ctlSP, 0)
+        ClickTool(frm, "btnSelect")
+        [Select](inp)
+        Field(Of ComboBox)(inp, "cmbA").Text = fSP.ToString(Globalization.CultureInfo.InvariantCulture)
+        [Select](ctlSP)
+        ClickListItem(Field(Of ComboBox)(ctlSP, "cmbA"), "DO1")
+        ClickCanvas(frm)
+        Assert.Equal(LoopID("DO1"), Row(ctlSP).LoopID1)
+        BlockMenu(frm, ctlSP, "Run")
+        CloseView(frm, "Dosing")
+
+        Dim sBatch = "B" & msRecipe
+        Assert.Equal("", moMain.NewBatch(sBatch, msRecipe))
+        arl = New ArrayList
+        moDB.GetDb(arl, sBatch, "Loops")
+        Dim iLoop As Decimal = arl.Cast(Of Loops).Single(Function(l) l.AliasName = "DO1").LoopID
+        Dim dEnd As Date = Now.AddSeconds(60)
+        Dim Written = Function() moMain.CurrentStatus(sBatch).Select("LoopID = " & iLoop).Any(Function(r) r("Quality") = "Good" AndAlso r("SP") = fSP)
+        Do Until Written() OrElse Now > dEnd
+            Pump(250)
+        Loop
+        Assert.True(Written())
+        Assert.Equal("", moMain.StopBatch())
+        Assert.Empty(moMessages)
     End Sub
 
     <Fact>
