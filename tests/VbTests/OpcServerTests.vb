@@ -71,12 +71,14 @@ Public Class OpcServerTests
             AddHandler grp.DataChanged, Sub(s, e) Array.ForEach(e.sts, Sub(st) changes.Add(st))
             grp.AdviseIOPCDataCallback()
 
+            Dim Called = Function() changes.Any(Function(st) st.HandleClient = 0 AndAlso st.Quality = 192 AndAlso CSng(st.DataValue) > 30)
+            ' The callback comes on the group's own timer, so the cache may answer first.
             Dim live = ReadUntil(grp, hs, Function(st) st.All(Function(x) x.Quality = 192) AndAlso CSng(st(0).DataValue) > 30 AndAlso
-                                                 CStr(st(2).DataValue) = "C" AndAlso CStr(st(3).DataValue) = DevValue)
+                                                 CStr(st(2).DataValue) = "C" AndAlso CStr(st(3).DataValue) = DevValue AndAlso Called())
             Assert.InRange(CSng(live(0).DataValue), 30.0F, 45.0F)
             Assert.Equal("C", live(2).DataValue)
             Assert.Equal(DevValue, live(3).DataValue)
-            Assert.Contains(changes, Function(st) st.HandleClient = 0 AndAlso st.Quality = 192 AndAlso CSng(st.DataValue) > 30)
+            Assert.True(Called())
 
             Dim sp = If(CSng(live(1).DataValue) = 36.5F, "37.5", "36.5")
             Dim errs() As Integer = Nothing
