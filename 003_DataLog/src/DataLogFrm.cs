@@ -290,21 +290,11 @@ namespace DataLog
 
         /// <summary>
         /// Runs every minute while the batch runs, so the open view shows the rows the data logger
-        /// wrote since.
+        /// wrote since, as Refresh does.
         /// </summary>
         private void Timer1_Tick(object sender, EventArgs e)
         {
-            try
-            {
-                if (displayModePV)
-                    DataLogDiplayPV();
-                else
-                    DisplayAll();
-            }
-            catch (Exception ex)
-            {
-                errorLogger.LogEvent(JalbeLia.LogType.Error, JalbeLia.LogTargets.Database, "DataLog.Timer1_Tick - " + ex.ToString());
-            }
+            toolStripButtonRefresh_Click(sender, e);
         }
 
         /// <summary>
