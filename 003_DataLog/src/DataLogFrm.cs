@@ -529,6 +529,8 @@ namespace DataLog
                 // Both grids share BindingSource1 and the navigator, so this also moves paging and
                 // the row count to the PV table.
                 BindingSource1.DataSource = dtPV;
+                // Unbinding first makes the grid build its columns anew from the new table.
+                dgvDisplayPV.DataSource = null;
                 dgvDisplayPV.DataSource = BindingSource1;
                 BindingNavigator1.BindingSource = BindingSource1;
                 dgvDisplayPV.Sort(dgvDisplayPV.Columns[0], ListSortDirection.Descending);

@@ -105,6 +105,66 @@ Public Class QuavovexMdiParentTests
         frm.Dispose()
     End Sub
 
+    ' The DataLog's PV view shows the loops picked in Settings > Select Loops, fewer or more, and paints.
+    <Fact>
+    Public Sub DataLogPVViewShowsTheLoopsSelectedInSettings()
+        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.GetCultureInfo("en-US")
+        Dim frm As QuavovexMdiParent.frmMain = StartMain()
+        frm.Show()
+        Dim oRecipe As Recipe = MakeRecipe(frm)
+        moDB.AddDb(New Loops With {.AliasName = "pH", .RecipeID = oRecipe.RecipeID}, "RecipeDatabase", "Loops")
+        Assert.Equal("", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
+        Threading.Thread.Sleep(1100)
+        For Each oLoop As Loops In Rows("B" & msTag, "Loops")
+            moDB.AddDb(New DbSetup.DataLog With {.LoopID = oLoop.LoopID, .Datetime = Now, .PV = 7, .SP = 7, .Output = 50, .Mode = "Auto", .Units = "U"}, "B" & msTag, "DataLog")
+        Next
+        frm.ShowDataLog()
+        Dim dl As DataLog.DataLogFrm = frm.MdiChildren.OfType(Of DataLog.DataLogFrm).Single
+        Dim Member = Function(o As Object, Name As String) o.GetType.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(o)
+        CType(Member(dl, "DisplayPVToolStripMenuItem"), Windows.Forms.ToolStripMenuItem).PerformClick()
+        Dim grid = CType(Member(dl, "dgvDisplayPV"), Windows.Forms.DataGridView)
+        Dim Check = Sub(Names As String())
+                        Using bmp As New Drawing.Bitmap(grid.Width, grid.Height)
+                            grid.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, grid.Width, grid.Height))
+                        End Using
+                        Assert.Equal(Names, grid.Columns.Cast(Of Windows.Forms.DataGridViewColumn).Select(Function(c) c.HeaderText))
+                    End Sub
+        Check({"DateTime", "Temperature", "pH"})
+
+        ' Settings > Select Loops: the loops checked, OK, then the Settings dialog's OK. Each dialog
+        ' gets a timer of its own, since a timer does not tick again while its tick handler runs.
+        Dim OnDialog = Sub(Of_ As Type, Act As Action(Of Windows.Forms.Form))
+                           Dim timer As New Windows.Forms.Timer With {.Interval = 200}
+                           AddHandler timer.Tick, Sub()
+                                                      Dim f = Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).FirstOrDefault(Function(o) o.GetType Is Of_ AndAlso o.Visible)
+                                                      If f Is Nothing Then Exit Sub
+                                                      timer.Stop()
+                                                      Act(f)
+                                                  End Sub
+                           timer.Start()
+                       End Sub
+        Dim SelectLoops = Sub(Checked As Boolean())
+                              OnDialog(GetType(DataLog.SelectLoopsFrm), Sub(sl)
+                                                                            Dim list = CType(Member(sl, "listLoops"), Windows.Forms.CheckedListBox)
+                                                                            For i As Integer = 0 To Checked.Length - 1
+                                                                                list.SetItemChecked(i, Checked(i))
+                                                                            Next
+                                                                            sl.AcceptButton.PerformClick()
+                                                                        End Sub)
+                              OnDialog(GetType(DataLog.SettingsFrm), Sub(st)
+                                                                         CType(Member(st, "buttonSelectLoops"), Windows.Forms.Button).PerformClick()
+                                                                         CType(Member(st, "buttonOK"), Windows.Forms.Button).PerformClick()
+                                                                     End Sub)
+                              CType(Member(dl, "toolStripButtonSettings"), Windows.Forms.ToolStripButton).PerformClick()
+                          End Sub
+        SelectLoops({True, False})
+        Check({"DateTime", "Temperature"})
+        SelectLoops({True, True})
+        Check({"DateTime", "Temperature", "pH"})
+        Assert.Equal("", frm.StopBatch())
+        frm.Dispose()
+    End Sub
+
     <Fact>
     Public Sub BatchNameThatExistsIsRefused()
         Dim frm As QuavovexMdiParent.frmMain = StartMain()
