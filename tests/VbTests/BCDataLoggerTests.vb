@@ -15,7 +15,7 @@ Public Class BCDataLoggerTests
     Private Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
 
     Public Sub New()
-        RunServerExe(Path.Combine(BinDir, "NBSMODBUS.exe"), "/RegServer")
+        OpcServerTests.RunServerExe(Path.Combine(BinDir, "NBSMODBUS.exe"), "/RegServer")
         Assert.Equal("", moMain.StartUp())
         Assert.Equal("", moMain.NewRecipe("R" & msBatch))
         moRecipe = moMain.FindRecipe("R" & msBatch)
@@ -31,12 +31,6 @@ Public Class BCDataLoggerTests
         moDB.GetDb(arl, msBatch, Table)
         Return arl
     End Function
-
-    Private Shared Sub RunServerExe(ByVal Exe As String, ByVal Switch As String)
-        Dim p = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Switch) With {.UseShellExecute = False})
-        Assert.True(p.WaitForExit(30000))
-        Assert.Equal(0, p.ExitCode)
-    End Sub
 
     ' A controller of the recipe, served by the OPC server ProgID; returns its EquipmentID.
     Private Function AddController(ByVal Name As String, ByVal ProgID As String) As Decimal
@@ -241,7 +235,7 @@ Public Class BCDataLoggerTests
                           .Replace("QUAVOVEX.NBSAFS", "QUAVOVEX.NBSAFS." & msBatch).Replace("5111", "5121"))
         File.WriteAllText(Path.Combine(sDir, "AfsOPC.xml"), File.ReadAllText(Path.Combine(BinDir, "AfsOPC.xml")) _
                           .Replace("""AFS_2""", """AFS_9""").Replace("<item key=""id"" value=""2"" />", "<item key=""id"" value=""9"" />"))
-        RunServerExe(Path.Combine(sDir, "NBSAFS.exe"), "/RegServer")
+        OpcServerTests.RunServerExe(Path.Combine(sDir, "NBSAFS.exe"), "/RegServer")
         Try
             AddLoop("Temp1", AddController("AFS_1", "QUAVOVEX.NBSAFS." & msBatch), "AFS_1.Temp")
             AddLoop("Temp9", AddController("AFS_9", "QUAVOVEX.NBSAFS." & msBatch), "AFS_9.Temp")
@@ -257,7 +251,7 @@ Public Class BCDataLoggerTests
             Next
             Assert.True(WaitFor(Function() StatusRow(iLoop1)("Quality") = "Bad"))
         Finally
-            RunServerExe(Path.Combine(sDir, "NBSAFS.exe"), "/UnregServer")
+            OpcServerTests.RunServerExe(Path.Combine(sDir, "NBSAFS.exe"), "/UnregServer")
             Directory.Delete(sDir, True)
         End Try
     End Sub

@@ -10,7 +10,7 @@ Imports OPCDA.NET
 Public Class OpcServerTests
     Private Shared ReadOnly BinDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin"))
 
-    Private Shared Sub RunServerExe(ByVal Exe As String, ByVal Switch As String)
+    Friend Shared Sub RunServerExe(ByVal Exe As String, ByVal Switch As String)
         Dim p = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Switch) With {.UseShellExecute = False})
         Assert.True(p.WaitForExit(30000))
         Assert.Equal(0, p.ExitCode)

@@ -256,8 +256,7 @@ Public Class ProgramViewTests
     ' controller keeps its setpoints).
     <Fact>
     Public Sub SetPtLoopPickedFromTheListIsSavedAndTheBatchWritesIt()
-        Dim p = Process.Start(New ProcessStartInfo("mono", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "bin", "NBSMODBUS.exe") & " /RegServer") With {.UseShellExecute = False})
-        Assert.True(p.WaitForExit(30000))
+        OpcServerTests.RunServerExe(Path.Combine(SelLoopsServers.BinDir, "NBSMODBUS.exe"), "/RegServer")
         moDB.AddDb(New Equipment With {.EquipmentName = "MOD_1", .OPCServerName = "QUAVOVEX.NBSMODBUS", .Description = "NBS Controller", .RecipeID = moRecipe.RecipeID}, "RecipeDatabase", "Equipment")
         Dim arl As New ArrayList
         moDB.GetDb(arl, moRecipe.RecipeID, "RecipeDatabase", "Equipment")

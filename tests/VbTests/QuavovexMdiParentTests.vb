@@ -23,6 +23,10 @@ Public Class QuavovexMdiParentTests
         Return oRecipe
     End Function
 
+    Private Shared Function Member(ByVal Obj As Object, ByVal Name As String) As Object
+        Return Obj.GetType.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Obj)
+    End Function
+
     Private Function Rows(ByVal DBName As String, ByVal Table As String) As ArrayList
         Dim arl As New ArrayList
         moDB.GetDb(arl, DBName, Table)
@@ -86,15 +90,14 @@ Public Class QuavovexMdiParentTests
         Assert.Equal("", frm.NewBatch("B" & msTag, MakeRecipe(frm).RecipeName))
         frm.ShowDataLog()
         Dim dl As DataLog.DataLogFrm = frm.MdiChildren.OfType(Of DataLog.DataLogFrm).Single
-        Dim Member = Function(Name As String) GetType(DataLog.DataLogFrm).GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dl)
-        Dim grid = CType(Member("dgvDataLog"), Windows.Forms.DataGridView)
+        Dim grid = CType(Member(dl, "dgvDataLog"), Windows.Forms.DataGridView)
         Assert.Equal(0, grid.Rows.Count)
 
         ' The screen shows the rows after the batch's start, which it compares by whole seconds.
         Threading.Thread.Sleep(1100)
         Dim oLoop As Loops = Assert.Single(Rows("B" & msTag, "Loops").Cast(Of Loops))
         moDB.AddDb(New DbSetup.DataLog With {.LoopID = oLoop.LoopID, .Datetime = Now, .PV = 36.5F, .SP = 37, .Output = 50, .Mode = "Auto", .Units = "C"}, "B" & msTag, "DataLog")
-        CType(Member("Timer1"), Windows.Forms.Timer).Interval = 500
+        CType(Member(dl, "Timer1"), Windows.Forms.Timer).Interval = 500
         Dim dEnd As Date = Now.AddSeconds(10)
         Do While grid.Rows.Count = 0 And Now < dEnd
             Windows.Forms.Application.DoEvents()
@@ -120,7 +123,6 @@ Public Class QuavovexMdiParentTests
         Next
         frm.ShowDataLog()
         Dim dl As DataLog.DataLogFrm = frm.MdiChildren.OfType(Of DataLog.DataLogFrm).Single
-        Dim Member = Function(o As Object, Name As String) o.GetType.GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(o)
         CType(Member(dl, "DisplayPVToolStripMenuItem"), Windows.Forms.ToolStripMenuItem).PerformClick()
         Dim grid = CType(Member(dl, "dgvDisplayPV"), Windows.Forms.DataGridView)
         Dim Check = Sub(Names As String())

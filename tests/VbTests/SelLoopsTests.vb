@@ -411,9 +411,7 @@ Public Class SelLoopsServers
 
     Public Sub New()
         For Each sExe In {"NBSAFS", "NBSMODBUS", "BIOFLOPROAB"}
-            Dim p = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(BinDir, sExe & ".exe") & """ /RegServer") With {.UseShellExecute = False})
-            p.WaitForExit()
-            Assert.Equal(0, p.ExitCode)
+            OpcServerTests.RunServerExe(Path.Combine(BinDir, sExe & ".exe"), "/RegServer")
             moServers.Add(New OPCDA.NET.OpcServer)
             Assert.Equal(0, moServers.Last.Connect("QUAVOVEX." & sExe))
         Next
