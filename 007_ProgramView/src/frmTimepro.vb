@@ -122,13 +122,15 @@ Partial Public Class frmTimepro
         If Not ValidateRow(e.RowIndex) Then e.Cancel = True
     End Sub
 
-    ' Mono's DataGridView raises no RowValidating: there the row is checked as the user leaves a cell of
-    ' it, but not again while ValidateRow itself moves the current cell.
+    ' Mono's DataGridView raises no RowValidating or RowValidated: there the row is checked, and the
+    ' preview flagged for a redraw, as the user leaves a cell of it, but not again while ValidateRow
+    ' itself moves the current cell.
     Private Sub dgvProfile_RowLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvProfile.RowLeave
         Static bChecking As Boolean
         If bChecking Then Exit Sub
         bChecking = True
         ValidateRow(e.RowIndex)
+        If Not mbSorting Then mbRedraw = True
         bChecking = False
     End Sub
 
@@ -579,7 +581,7 @@ Partial Public Class frmTimepro
             mbSorting = True
             ' Sorting can raise the grid's validation events, so mbSorting keeps RowValidated from
             ' setting mbRedraw again and starting an endless redraw loop on the timer.
-            dgvProfile.Sort(dgvProfile.Columns("colDEcHrs"), System.ComponentModel.ListSortDirection.Ascending)
+            dgvProfile.Sort(dgvProfile.Columns("colDecHrs"), System.ComponentModel.ListSortDirection.Ascending)
             mbSorting = False
             SetTimeScale()
             SetVerticalScale()

@@ -46,6 +46,7 @@ Public Class ProgramViewTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         moTimer.Dispose()
+        moMain.StopBatch()
         moMain.Dispose()
     End Sub
 
@@ -311,6 +312,18 @@ Public Class ProgramViewTests
     Public Sub TimeProfileIsEditedInItsDialog()
         Dim frm = NewView()
         Dim tp = Place(frm, "btnTmPro", 40, 60)
+        ' After the dialog's timer has ticked, the preview's axes span the profile (0:00 to 3:00,
+        ' 0.0 to 5.0) and its line ends at 4, a fifth from the top. Read in the dialog, checked after it.
+        Dim labels As New List(Of String()), lines As New List(Of List(Of Integer))
+        Dim Preview = Sub(f As Form)
+                          Pump(500)
+                          labels.Add({"lblStEFT", "lblMidEFT", "lblEndEFT", "lblBotVal", "lblTopVal"}.Select(Function(n) f.Controls.Find(n, True).Single().Text).ToArray)
+                          Dim pic = f.Controls.Find("picPre", True).Single()
+                          Using bmp As New Drawing.Bitmap(pic.Width, pic.Height)
+                              pic.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, pic.Width, pic.Height))
+                              lines.Add(Enumerable.Range(0, pic.Height).Where(Function(y) bmp.GetPixel(pic.Width * 19 \ 20, y).ToArgb = Drawing.Color.Black.ToArgb).Select(Function(y) y - pic.Height \ 5).ToList())
+                          End Using
+                      End Sub
         moOnDialog = Sub(f)
                          Dim grid = f.Controls.Find("dgvProfile", True).OfType(Of DataGridView).Single()
                          grid.Rows.Add("0:00", "1", "Step")
@@ -318,11 +331,24 @@ Public Class ProgramViewTests
                          For Each r As Integer In {0, 1, 2}
                              grid.CurrentCell = grid.Rows(r).Cells(0)
                          Next
+                         Preview(f)
                          f.Controls.Find("OK_Button", True).OfType(Of Button).Single().PerformClick()
                      End Sub
         BlockMenu(frm, tp, "Edit")
         ' Each row is taken as the user leaves it; the grid's empty new row ends the text.
         Assert.Equal("TimeProfile" & vbTab & "0" & vbTab & "1" & vbTab & "Step" & vbCrLf & "2.5" & vbTab & "4" & vbTab & "Ramp" & vbCrLf & vbTab & vbTab & vbCrLf, Row(tp).ProgramText)
+        ' Opened again, the saved profile is previewed the same way.
+        moOnDialog = Sub(f)
+                         Preview(f)
+                         f.Controls.Find("Cancel_Button", True).OfType(Of Button).Single().PerformClick()
+                     End Sub
+        BlockMenu(frm, tp, "Edit")
+        Assert.Equal(2, labels.Count)
+        For i As Integer = 0 To 1
+            Assert.Equal({"0:00", "1:30", "3:00", "0.0", "5.0"}, labels(i))
+            Assert.NotEmpty(lines(i))
+            Assert.All(lines(i), Sub(dy) Assert.InRange(dy, -5, 5))
+        Next
 
         Assert.Empty(moMessages)
     End Sub
