@@ -1843,8 +1843,12 @@ Public Class frmSelLoops
             End If
         End Try
         ' Rebinding resets the grid; mbRefLpsBusy keeps the rebind from calling back into this
-        ' method.
-        RefreshloopsGrid()
+        ' method. It runs once the grid has finished with the key that ended the edit; Enter in the
+        ' last row has by then begun a new row in the old table (Mono), which is dropped first.
+        BeginInvoke(New MethodInvoker(Sub()
+                                          If dgvLoops.DataSource IsNot Nothing Then BindingContext(dgvLoops.DataSource).CancelCurrentEdit()
+                                          RefreshloopsGrid()
+                                      End Sub))
 
     End Sub
 

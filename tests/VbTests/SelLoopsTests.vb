@@ -131,12 +131,14 @@ Public Class SelLoopsTests
         Return dt
     End Function
 
-    ' Types Text into a grid cell as the user does and leaves the cell.
+    ' Types Text into a grid cell as the user does and leaves the cell; the window then handles what
+    ' that queued, as it does before the user's next input.
     Private Shared Sub EditCell(ByVal dgv As DataGridView, ByVal Column As String, ByVal Text As String)
         dgv.CurrentCell = dgv.Rows(0).Cells(Column)
         dgv.BeginEdit(True)
         dgv.EditingControl.Text = Text
         dgv.EndEdit()
+        Application.DoEvents()
     End Sub
 
     <Fact>
@@ -198,6 +200,7 @@ Public Class SelLoopsTests
         Next
         Assert.Equal(2 + ctl.Nodes.Count, Grid(loops).Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
         Assert.Equal(2 + ctl.Nodes.Count, CType(GetType(QuavovexMdiParent.frmMain).GetField("moCurrStat", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Dictionary(Of String, DataTable))("B" & msTag).Rows.Count)
+        Assert.Equal("", frm.StopBatch())
         frm.Close()
     End Sub
 
@@ -299,6 +302,33 @@ Public Class SelLoopsTests
         frm.Close()
     End Sub
 
+    ' Enter ends the edit of the last loop's InitialSetpoint, handed on as the message loop hands a key
+    ' (the editing control's key processing): the loop is saved and the grid refreshed after the key.
+    <Fact>
+    Public Sub EnterAfterEditingTheLastLoopsSetpointSavesItAndRefreshesTheGrid()
+        Dim frm = StartMain(False)
+        Dim oRecipe As Recipe = frm.FindRecipe("R" & msTag)
+        ArrangeLoop("", oRecipe.RecipeID)
+        ArrangeLoop("", oRecipe.RecipeID)
+        Dim loops = OpenLoops(frm)
+        Dim dgv = Grid(loops), bound = dgv.DataSource
+        Dim iLast As Integer = dgv.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow) - 1
+        Dim iLoop As Decimal = dgv.Item("LoopID", iLast).Value
+        dgv.CurrentCell = dgv.Item("InitialSetpoint", iLast)
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = "6.9"
+        Dim msg = Message.Create(dgv.EditingControl.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero)
+        Assert.True(dgv.EditingControl.PreProcessMessage(msg))
+        WaitFor(Function() dgv.DataSource IsNot bound)
+        Assert.Equal(6.9!, CSng(LoopRows("", oRecipe.RecipeID).Select("LoopID = " & iLoop)(0)("InitialSetpoint")))
+        Assert.Equal("6.9", dgv.Rows.Cast(Of DataGridViewRow).Single(Function(r) Not r.IsNewRow AndAlso r.Cells("LoopID").Value = iLoop).Cells("InitialSetpoint").FormattedValue)
+
+        Dim iFirst As Decimal = dgv.Item("LoopID", 0).Value
+        EditCell(dgv, "InitialSetpoint", "5")
+        Assert.Equal(5.0!, CSng(LoopRows("", oRecipe.RecipeID).Select("LoopID = " & iFirst)(0)("InitialSetpoint")))
+        frm.Close()
+    End Sub
+
     Private Function RemoveFirstLoop(ByVal loops As SelLoops.frmSelLoops) As List(Of String)
         Grid(loops).Rows(0).Selected = True
         Return WithDialogs(Sub() Find(Of Button)(loops, "btnRemove").PerformClick(), "Yes")
@@ -336,6 +366,7 @@ Public Class SelLoopsTests
         Assert.True(CBool(LoopRows("B" & msTag, 0).Rows(0)("InActive")))
         Assert.Contains("Deactivate Loop|B" & msTag & "|" & iLoopID, moNotes)
         Assert.Equal(0, dtStat.Rows.Count)
+        Assert.Equal("", frm.StopBatch())
         frm.Close()
     End Sub
 
