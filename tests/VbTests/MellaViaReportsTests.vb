@@ -5,15 +5,24 @@ Imports MellaViaReports
 ' 010's report tool under Xvfb: a batch made through the main window with logged rows, picked in
 ' FrmReport's list; Display Report fills the viewer of the Crystal Reports stand-in.
 Public Class MellaViaReportsTests
+    Implements IDisposable
     Private ReadOnly msTag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly msBatch As String = "MellaViaReportsB" & msTag
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "MellaViaReportsTests.log", "Test log "))
     Private mdStart As Date
+    Private moMain As QuavovexMdiParent.frmMain
+
+    ' The test's batch ends with it, so no later main window starts a logger for it.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        moMain.StopBatch()
+        moMain.Dispose()
+    End Sub
 
     ' A running batch of a recipe with 9 loops, started two hours ago, each loop logged at
     ' minutes 1 to 3, with one alarm, one event and one user-defined event.
     Private Function MakeBatch() As QuavovexMdiParent.frmMain
         Dim frm As New QuavovexMdiParent.frmMain
+        moMain = frm
         Assert.Equal("", frm.StartUp())
         Assert.Equal("", frm.NewRecipe("MellaViaReportsR" & msTag))
         Dim oRecipe As Recipe = frm.FindRecipe("MellaViaReportsR" & msTag)

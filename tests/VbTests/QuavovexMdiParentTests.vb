@@ -66,6 +66,8 @@ Public Class QuavovexMdiParentTests
         Assert.Equal(#1/1/1753#, Assert.Single(Rows("B" & msTag, "EFT").Cast(Of EFT)).EndTime)
         Assert.True(frm.FindRecipe(oRecipe.RecipeName).UsedInBatch)
         Assert.Equal("Bioreactor - Batch: B" & msTag, frm.Text)
+        Assert.Equal("", frm.StopBatch())
+        frm.Dispose()
     End Sub
 
     <Fact>
@@ -174,5 +176,7 @@ Public Class QuavovexMdiParentTests
         Assert.Equal("", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
         Assert.Equal("A batch named 'B" & msTag & "' exists already.", frm.NewBatch("B" & msTag, oRecipe.RecipeName))
         Assert.Single(Rows("RecipeDatabase", "Batch").Cast(Of Batch), Function(b) b.BatchName = "B" & msTag)
+        Assert.Equal("", frm.StopBatch())
+        frm.Dispose()
     End Sub
 End Class

@@ -16,6 +16,7 @@ Public Class SynopticViewTests
     ' The main window closes after each test; a new view still open keeps its name (Cancel in frmRenameView).
     Public Sub Dispose() Implements IDisposable.Dispose
         If moMain Is Nothing Then Exit Sub
+        moMain.StopBatch()
         WithDialogs(Sub() moMain.Close(), Sub(f) f.Close())
         moMain.Dispose()
     End Sub
