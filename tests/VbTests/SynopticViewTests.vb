@@ -13,7 +13,8 @@ Public Class SynopticViewTests
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "SynopticViewTests.log", "Test log "))
     Private moMain As QuavovexMdiParent.frmMain
 
-    ' The main window closes after each test; a new view still open keeps its name (Cancel in frmRenameView).
+    ' The main window closes after each test, the batch it has open ended (so no later main window
+    ' starts a logger for it); a new view still open keeps its name (Cancel in frmRenameView).
     Public Sub Dispose() Implements IDisposable.Dispose
         If moMain Is Nothing Then Exit Sub
         moMain.StopBatch()
@@ -371,5 +372,6 @@ Public Class SynopticViewTests
         Click(frm, "btnValve")
         ClickAt(frm, 200, 200)
         Assert.Equal("SynPump", Assert.Single(Rows(frm)).Element)
+        Assert.Equal("", moMain.OpenBatch("B" & msTag))
     End Sub
 End Class

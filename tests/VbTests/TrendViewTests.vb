@@ -7,20 +7,12 @@ Imports TrendView
 ' TrendView's jobs (013) on trend views that the main window opens, under Xvfb, against the SQL
 ' Server stand-in (stubs/start). Each test makes its own recipe and running batch.
 Partial Public Class TrendViewTests
-    Implements IDisposable
     Private ReadOnly msTag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
     Private ReadOnly moDB As New DatabaseSetup(New JalbeLia.JalbeLia(Path.GetTempPath & "TrendViewTests.log", "Test log "))
     Private moMain As QuavovexMdiParent.frmMain
     Private msBatch As String
     Private mdStart As Date
     Private miTemp As Integer
-
-    ' The test's batch ends with it, so no later main window starts a logger for it.
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If moMain Is Nothing Then Exit Sub
-        moMain.StopBatch()
-        moMain.Dispose()
-    End Sub
 
     ' A field of the form; WithEvents controls are fields named with a leading underscore.
     Private Shared Function Field(Of T)(ByVal o As Object, ByVal sName As String) As T
@@ -128,8 +120,10 @@ Partial Public Class TrendViewTests
         Return If(lbl.Visible, lbl.Text, "")
     End Function
 
-    ' Closes the main window; a new view still open keeps its name (Cancel in frmRenameView).
+    ' Ends the test's batch, so no later main window starts a logger for it, and closes the main
+    ' window; a new view still open keeps its name (Cancel in frmRenameView).
     Private Sub Finish()
+        moMain.StopBatch()
         WithDialog("frmRenameView", Sub(dlg) ClickButton(dlg, "Cancel"), Sub() moMain.Close())
         moMain.Dispose()
     End Sub
