@@ -579,8 +579,9 @@ Partial Public Class frmTimepro
         'Redraw the preview
         Try
             mbSorting = True
-            ' Sorting can raise the grid's validation events, so mbSorting keeps RowValidated from
-            ' setting mbRedraw again and starting an endless redraw loop on the timer.
+            ' Sorting can raise the grid's validation and row events, so mbSorting keeps RowValidated
+            ' (RowLeave under Mono) from setting mbRedraw again and starting an endless redraw loop
+            ' on the timer.
             dgvProfile.Sort(dgvProfile.Columns("colDecHrs"), System.ComponentModel.ListSortDirection.Ascending)
             mbSorting = False
             SetTimeScale()
