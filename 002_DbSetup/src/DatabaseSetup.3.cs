@@ -397,11 +397,11 @@ namespace DbSetup
                     case "Recipe":
                         foreach (Recipe recipe in arrayList)
                         {
-                            // DateTime is written through ToString inside quotes. The server must
-                            // be able to convert the current culture's date text.
+                            // DateTime is written inside quotes in the culture-independent ISO 8601
+                            // form, which the server reads the same way under any date setting.
                             sqlstr = "INSERT INTO " + table + " VALUES ( '" +
                             EscapeSqlText(recipe.RecipeName) + "' , '" + EscapeSqlText(recipe.Description) + "' , '" + recipe.UsedInBatch + "' , '" +
-                            EscapeSqlText(recipe.Owner) + "' , '" + recipe.DateTime + "' , '" + recipe.FolderID + "') ";
+                            EscapeSqlText(recipe.Owner) + "' , '" + recipe.DateTime.ToString("s") + "' , '" + recipe.FolderID + "') ";
                             sqlcomm.CommandText = sqlstr;
                             sqlInfo.NumberofRowsEffected = sqlInfo.NumberofRowsEffected + sqlcomm.ExecuteNonQuery();
                         }
@@ -422,7 +422,7 @@ namespace DbSetup
                             // DataLogInterval is the only parameter, at index i.
                             sqlstr = "INSERT INTO " + table + " VALUES ( '" +
                             EscapeSqlText(batch.BatchName) + "' , '" + EscapeSqlText(batch.Description) + "' , '" + batch.RecipeID +
-                            "', @DataLogInterval" + i.ToString() + " ,'" + EscapeSqlText(batch.Owner) + "' , '" + batch.DateTime +
+                            "', @DataLogInterval" + i.ToString() + " ,'" + EscapeSqlText(batch.Owner) + "' , '" + batch.DateTime.ToString("s") +
                             "' , '" + batch.DisplayDecimalHours + "' , '" + batch.FolderID + "') ";
                             sqlcomm.CommandText = sqlstr;
                             sqlcomm.Parameters.Add(new System.Data.SqlClient.SqlParameter("@DataLogInterval" + i.ToString(), batch.DataLogInterval));
@@ -457,9 +457,9 @@ namespace DbSetup
                         i = 0;
                         foreach (EventLog eventlog in arrayList)
                         {
-                            // TimeStamp is quoted ToString text. Value is a parameter so a missing
+                            // TimeStamp is quoted ISO 8601 text. Value is a parameter so a missing
                             // value is stored as NULL.
-                            sqlstr = "INSERT INTO " + table + " VALUES ('" + eventlog.TimeStamp +
+                            sqlstr = "INSERT INTO " + table + " VALUES ('" + eventlog.TimeStamp.ToString("s") +
                             "' , '" + EscapeSqlText(eventlog.Description) + "' , @Value" + i.ToString() + " , '" + EscapeSqlText(eventlog.UserName) +
                             "' , '" + EscapeSqlText(eventlog.Comments) + "')";
                             sqlcomm.CommandText = sqlstr;
@@ -475,7 +475,7 @@ namespace DbSetup
                     case "UserDefinedEventLog":
                         foreach (UserDefinedEventLog userdefinedeventlog in arrayList)
                         {
-                            sqlstr = "INSERT INTO " + table + " VALUES ('" + userdefinedeventlog.TimeStamp +
+                            sqlstr = "INSERT INTO " + table + " VALUES ('" + userdefinedeventlog.TimeStamp.ToString("s") +
                             "' , '" + EscapeSqlText(userdefinedeventlog.UserName) + "' , '" + EscapeSqlText(userdefinedeventlog.Comments) + "')";
                             sqlcomm.CommandText = sqlstr;
                             sqlInfo.NumberofRowsEffected = sqlInfo.NumberofRowsEffected + sqlcomm.ExecuteNonQuery();
@@ -489,7 +489,7 @@ namespace DbSetup
                             // text, and the sixteen numeric readings are all parameters so each
                             // may be NULL.
                             sqlstr = "INSERT INTO " + table + " VALUES ('" + datalog.LoopID +
-                            "' , '" + datalog.Datetime + "' , @SP" + i.ToString() + " , @PV" + i.ToString() + " , @Output" + i.ToString() + " , '" + EscapeSqlText(datalog.Mode) + "' , '" + EscapeSqlText(datalog.Units) +
+                            "' , '" + datalog.Datetime.ToString("s") + "' , @SP" + i.ToString() + " , @PV" + i.ToString() + " , @Output" + i.ToString() + " , '" + EscapeSqlText(datalog.Mode) + "' , '" + EscapeSqlText(datalog.Units) +
                             "' , @Proportional" + i.ToString() + " , @Integral" + i.ToString() + " , @Derivative" + i.ToString() + " , @DeadBand" + i.ToString() + " , @ControlMode" + i.ToString() +
                             " , @Totalizer" + i.ToString() + " , @SPL" + i.ToString() + " , @SPH" + i.ToString() + " , @Unused1" + i.ToString() + " , @Unused2" + i.ToString() + " , @Unused3" + i.ToString() +
                             " , @Unused4" + i.ToString() + " , @Unused5" + i.ToString() + ")";
@@ -561,7 +561,7 @@ namespace DbSetup
                             // Every AlarmLog field, including Value and Datetime, is written as
                             // quoted text. Only Type, Activity and AcknowledgeBy are escaped.
                             sqlstr = "INSERT INTO " + table + " VALUES ('" + alarmcollection.AlarmID +
-                            "' , '" + alarmcollection.LoopID + "' , '" + EscapeSqlText(alarmcollection.Type) + "' , '" + EscapeSqlText(alarmcollection.Activity) + "' , '" + alarmcollection.Datetime + "' , '" + alarmcollection.Value +
+                            "' , '" + alarmcollection.LoopID + "' , '" + EscapeSqlText(alarmcollection.Type) + "' , '" + EscapeSqlText(alarmcollection.Activity) + "' , '" + alarmcollection.Datetime.ToString("s") + "' , '" + alarmcollection.Value +
                             "' , '" + EscapeSqlText(alarmcollection.AcknowledgeBy) + "')";
                             sqlcomm.CommandText = sqlstr;
                             sqlInfo.NumberofRowsEffected = sqlInfo.NumberofRowsEffected + sqlcomm.ExecuteNonQuery();
@@ -570,9 +570,9 @@ namespace DbSetup
                     case "EFT":
                         foreach (EFT efttime in arrayList)
                         {
-                            // Start, end and the Assumed flag go in as quoted ToString text.
-                            sqlstr = "INSERT INTO " + table + " VALUES ('" + efttime.StartTime +
-                            "' , '" + efttime.EndTime + "' , '" + efttime.Assumed + "')";
+                            // Start and end go in as quoted ISO 8601 text, the Assumed flag as quoted ToString text.
+                            sqlstr = "INSERT INTO " + table + " VALUES ('" + efttime.StartTime.ToString("s") +
+                            "' , '" + efttime.EndTime.ToString("s") + "' , '" + efttime.Assumed + "')";
                             sqlcomm.CommandText = sqlstr;
                             sqlInfo.NumberofRowsEffected = sqlInfo.NumberofRowsEffected + sqlcomm.ExecuteNonQuery();
                         }

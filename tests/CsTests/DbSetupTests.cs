@@ -27,7 +27,7 @@ namespace CsTests
 
         public DbSetupTests()
         {
-            // Dates and numbers go into the SQL text in the current culture, as on the program's machines.
+            // Numbers go into the SQL text in the current culture, as on the program's machines.
             Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("en-US");
             db = NewDatabaseSetup();
             EnsureDatabases(db);
@@ -237,6 +237,23 @@ namespace CsTests
             Assert.Equal(SqlInformation.SqlExceptionType.Success, delete.SqlError);
             Assert.Equal(1, delete.NumberofRowsEffected);
             Assert.Single(Mine(database, table, spec.Id, before));
+        }
+
+        [Fact]
+        public void DatesKeepTheirDayAndMonthUnderADayFirstCulture()
+        {
+            // The samples are dated 4 March, which a month-first reading of day-first text makes 3 April.
+            Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("en-GB");
+            try
+            {
+                foreach (var (database, table) in new[] { (Recipe, "Recipe"), (Recipe, "Batch"), (Batch, "EFT"), (Batch, "DataLog"),
+                    (Batch, "AlarmLog"), (Batch, "EventLog"), (Batch, "UserDefinedEventLog"), (Batch, "StaticVariables") })
+                    RecordsAreAddedReadUpdatedAndDeletedFieldByField(database, table);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("en-US");
+            }
         }
 
         [Fact]
