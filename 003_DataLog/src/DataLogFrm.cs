@@ -366,9 +366,9 @@ namespace DataLog
                 {
                     DataTable dt = new DataTable();
                     db.GetDb(dt, databaseName, "EFT");
-                    // Only startTimeDatalog is set here; startTimeEFT keeps whatever
-                    // DataLogInitialize set.
+                    // Sets startTimeDatalog and the elapsed-time reference startTimeEFT.
                     startTimeDatalog = (DateTime)(dt.Rows[dt.Rows.Count - 1][1]);
+                    startTimeEFT = (DateTime)(dt.Rows[dt.Rows.Count - 1][1]);
                 }
 
                 if (TimeString != null)
