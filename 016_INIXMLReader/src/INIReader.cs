@@ -101,6 +101,7 @@ namespace INIXMLReader
                                     return mReader.Value;
                                 }
                             }
+                            mReader.MoveToElement();
                         }
 
                         //取得該節點數值
@@ -119,10 +120,14 @@ namespace INIXMLReader
 
                         break;
 
-                    // The first closing tag ends the search, even one from an earlier sibling, so
-                    // an item placed after such a sibling gives "".
+                    // The closing tag of the section, or of the wanted item, ends the search.
                     case System.Xml.XmlNodeType.EndElement:
-                        return "";
+                        if (mReader.Name == Section || bSwitch)
+                        {
+                            return "";
+                        }
+
+                        break;
                 }
 
             } while (mReader.Read());
