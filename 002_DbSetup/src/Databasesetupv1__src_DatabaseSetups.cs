@@ -767,8 +767,9 @@ namespace DbSetup
         {
             // Each single quote is doubled so that the value stays inside its surrounding quotes.
             // For example, O'Brien becomes O''Brien and is stored as O'Brien. No other character
-            // is altered.
-            return Convert.ToString(value).Replace("'", "''");
+            // is altered. A date is written in the ISO 8601 form, which the server reads the
+            // same way under any date setting.
+            return (value is DateTime ? ((DateTime)value).ToString("s") : Convert.ToString(value)).Replace("'", "''");
         }
     }
 }
