@@ -139,35 +139,35 @@ namespace DataLog
                 string query;
                 if (!extraColumnsPresent)
                 {
-                    // An end time whose text equals this value means no upper bound, so only the
-                    // start filter is applied. The comparison is made on the DateTime text in the
-                    // current culture.
-                    if (UserEndTime.ToString() == "1/1/1753 12:00:00 AM")
+                    // The end time 1/1/1753 means no upper bound, so only the start filter is
+                    // applied. The times go into the query in the ISO 8601 form, which the server
+                    // reads the same way under any date setting.
+                    if (UserEndTime == new DateTime(1753, 1, 1))
                     {
                         query =
                             " Select Loops.AliasName,DataLog.Setpoint,DataLog.PV,DataLog.Output,DataLog.Mode,DataLog.Units,DataLog.DateTime from DataLog,Loops" +
-                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime > '" + UserStartTime.ToString() + "'";
+                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime > '" + UserStartTime.ToString("s") + "'";
                     }
                     else
                     {
                         query =
                             " Select Loops.AliasName,DataLog.Setpoint,DataLog.PV,DataLog.Output,DataLog.Mode,DataLog.Units,DataLog.DateTime from DataLog,Loops" +
-                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime < '" + UserEndTime.ToString() + "' and DataLog.Datetime > '" + UserStartTime.ToString() + "'";
+                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime < '" + UserEndTime.ToString("s") + "' and DataLog.Datetime > '" + UserStartTime.ToString("s") + "'";
                     }
                 }
                 else
                 {
-                    if (UserEndTime.ToString() == "1/1/1753 12:00:00 AM")
+                    if (UserEndTime == new DateTime(1753, 1, 1))
                     {
                         query =
                             " Select Loops.AliasName,DataLog.Setpoint,DataLog.PV,DataLog.Output,DataLog.Mode,DataLog.Units,DataLog.Proportional,DataLog.Integral,DataLog.Derivative,DataLog.Deadband,DataLog.Totalizer,DataLog.DateTime from DataLog,Loops" +
-                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime > '" + UserStartTime.ToString() + "'";
+                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime > '" + UserStartTime.ToString("s") + "'";
                     }
                     else
                     {
                         query =
                             " Select Loops.AliasName,DataLog.Setpoint,DataLog.PV,DataLog.Output,DataLog.Mode,DataLog.Units,DataLog.Proportional,DataLog.Integral,DataLog.Derivative,DataLog.Deadband,DataLog.Totalizer,DataLog.DateTime from DataLog,Loops" +
-                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime < '" + UserEndTime.ToString() + "' and DataLog.Datetime > '" + UserStartTime.ToString() + "'";
+                            " where Loops.LoopID = DataLog.LoopID and DataLog.Datetime < '" + UserEndTime.ToString("s") + "' and DataLog.Datetime > '" + UserStartTime.ToString("s") + "'";
                     }
 
                 }
@@ -326,9 +326,8 @@ namespace DataLog
             try
             {
                 string TimeString = null;
-                // The date of an unset DateTime has this text in the current culture, which means
-                // DataLogInitialize did not get a start time.
-                if (startTimeDatalog.Date.ToString() != "1/1/0001 12:00:00 AM" & (startTimeDatalog.Date.ToString() != null))
+                // An unset DateTime means DataLogInitialize did not get a start time.
+                if (startTimeDatalog.Date != DateTime.MinValue & (startTimeDatalog.Date.ToString() != null))
                 {
                     if (!BatchRunning)
                     {
@@ -399,17 +398,17 @@ namespace DataLog
                 DataTable loopsDT = new DataTable();
                 DataTable dataLogDT1 = new DataTable();
                 string query;
-                if (UserEndTime.ToString() == "1/1/1753 12:00:00 AM")
+                if (UserEndTime == new DateTime(1753, 1, 1))
                 {
                     query =
                         " Select * from DataLog" +
-                        " where DataLog.Datetime > '" + UserStartTime.ToString() + "'";
+                        " where DataLog.Datetime > '" + UserStartTime.ToString("s") + "'";
                 }
                 else
                 {
                     query =
                         " Select * from DataLog" +
-                        " where DataLog.Datetime < '" + UserEndTime.ToString() + "' and DataLog.Datetime > '" + UserStartTime.ToString() + "'";
+                        " where DataLog.Datetime < '" + UserEndTime.ToString("s") + "' and DataLog.Datetime > '" + UserStartTime.ToString("s") + "'";
                 }
 
                 db.GetDb(query, dataLogDT1, batchName);

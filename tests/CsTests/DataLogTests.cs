@@ -85,5 +85,41 @@ namespace CsTests
             form.Close();
             DbSetupTests.Drop(name);
         }
+
+        [Fact]
+        public void UnderADayFirstCultureTheWindowShowsTheRowsAndTimesAnEFTWrittenAfterItOpened()
+        {
+            var culture = CultureInfo.GetCultureInfo("en-GB");
+            Thread.CurrentThread.CurrentCulture = culture;
+            try
+            {
+                DatabaseSetup db = DbSetupTests.NewDatabaseSetup();
+                string name = "DataLogTestGB" + DbSetupTests.Run;
+                DateTime start = MakeBatch(db, name);
+                var log = new JalbeLia.JalbeLia(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "CsTests-DataLog.log"), "CsTests", true);
+                var form = new DataLogFrm(name, true, false, "Batch", log, culture);
+                form.Show();
+                Application.DoEvents();
+                Assert.Equal(6, Field<DataGridView>(form, "dgvDataLog").Rows.Count);
+                form.Close();
+
+                // A batch database whose EFT row comes after the window opened: the elapsed time counts from that row.
+                DbSetupTests.Drop(name);
+                Assert.Equal(SqlInformation.SqlExceptionType.Success, DbSetupTests.NoDialog(() => db.CreateDb(name, "Batch")).SqlError);
+                form = new DataLogFrm(name, true, false, "Batch", log, culture);
+                form.Show();
+                db.AddDb(new EFT { StartTime = start, EndTime = new DateTime(1753, 1, 1) }, name, "EFT");
+                var label = Field<ToolStripStatusLabel>(form, "ToolStripStatusLabelEFT");
+                for (DateTime until = DateTime.Now.AddSeconds(10); !label.Text.StartsWith("EFT:") && DateTime.Now < until; Thread.Sleep(50))
+                    Application.DoEvents();
+                Assert.StartsWith("EFT: 2:0", label.Text);
+                form.Close();
+                DbSetupTests.Drop(name);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = CultureInfo.GetCultureInfo("en-US");
+            }
+        }
     }
 }
