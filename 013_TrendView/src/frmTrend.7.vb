@@ -24,7 +24,7 @@ Partial Public Class frmTrend
         Dim dTimeStamp As Integer
         Dim dtStartWin As Date
         Dim dtEndWin As Date
-        Dim iChrtPointSec As Single             'Seconds per chart point TDR 045
+        Dim iChrtPointSec As Single             'Seconds per chart point
         Dim iViewLenSec As Single               'Number of seconds to cover viewing window
         Dim sFlter As String
         Dim iWid As Integer
@@ -55,7 +55,7 @@ Partial Public Class frmTrend
             ' The window reaches one chart point back and 5 s forward, so a sample logged slightly
             ' after the cursor time still counts.
             dtStartWin = DateAdd(DateInterval.Second, dTimeStamp - iChrtPointSec, mdBatchStartTime)
-            dtEndWin = DateAdd(DateInterval.Second, dTimeStamp + 5, mdBatchStartTime)      'TDR 068
+            dtEndWin = DateAdd(DateInterval.Second, dTimeStamp + 5, mdBatchStartTime)
 
         Catch ex As Exception
             If Not moErrLog Is Nothing Then
@@ -131,7 +131,7 @@ Partial Public Class frmTrend
 #Region "  Locale Related Methods  "
 
     Private Sub LocalizeForm()
-        'TDR 072 Replaced all hard-coded strings with calls to the string resource file
+        'The texts come from the string resource file
         Dim rm As System.Resources.ResourceManager
         Dim enUS As New System.Globalization.CultureInfo("en-US")
 
@@ -142,7 +142,7 @@ Partial Public Class frmTrend
         System.Threading.Thread.CurrentThread.CurrentCulture = enUS
 
         Try
-            'TDR 072 Replaced all hard-coded strings with calls to the string resource file
+            'The texts come from the string resource file
             Label1.Text = rm.GetString("strSetup")
             Label2.Text = rm.GetString("strPV")
             Label3.Text = rm.GetString("strSP")
@@ -283,7 +283,6 @@ Partial Public Class frmTrend
         Dim x As New frmEnterEv
         Dim oElog As DbSetup.UserDefinedEventLog
 
-        ' TDR 024
         'Display a pop-up to get descriptive text
         x.ShowDialog()
 
