@@ -496,15 +496,15 @@ namespace DbSetup
                         break;
 
                     case "EFT":
-                        EFT tArray = obj as EFT;
+                        EFT eftObj = obj as EFT;
                         foreach (DataRow dr in tableObj.Rows)
                         {
                             // The first column holds the EFTID.
-                            if ((decimal)dr[0] == tArray.EFTID)
+                            if ((decimal)dr[0] == eftObj.EFTID)
                             {
-                                dr[1] = tArray.StartTime;
-                                dr[2] = tArray.EndTime;
-                                dr[3] = tArray.Assumed;
+                                dr[1] = eftObj.StartTime;
+                                dr[2] = eftObj.EndTime;
+                                dr[3] = eftObj.Assumed;
                                 sqlInformation.NumberofRowsEffected += dAdapter.Update(tableObj);
                             }
                         }

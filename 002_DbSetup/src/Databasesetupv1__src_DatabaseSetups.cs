@@ -548,18 +548,18 @@ namespace DbSetup
                     #endregion
                     #region Eft
                     case "EFT":
-                        EFT eftError = obj as EFT;
+                        EFT eft = obj as EFT;
 
-                        query = "INSERT INTO " + table + " VALUES (@StartTime , @EndTime , '" + SqlText(eftError.Assumed) + "')";
+                        query = "INSERT INTO " + table + " VALUES (@StartTime , @EndTime , '" + SqlText(eft.Assumed) + "')";
                         cmd.CommandText = query;
                         // The times are sent with an explicit DateTime type, so SqlClient converts
                         // them without relying on date text formats. Unlike the other cases, there
                         // is no DBNull substitution here.
                         SqlParameter time1 = new SqlParameter("@StartTime", System.Data.SqlDbType.DateTime);
-                        time1.Value = eftError.StartTime;
+                        time1.Value = eft.StartTime;
                         cmd.Parameters.Add(time1);
                         SqlParameter time2 = new SqlParameter("@EndTime", System.Data.SqlDbType.DateTime);
-                        time2.Value = eftError.EndTime;
+                        time2.Value = eft.EndTime;
                         cmd.Parameters.Add(time2);
                         break;
                     #endregion
