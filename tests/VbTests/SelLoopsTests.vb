@@ -396,8 +396,9 @@ Public Class SelLoopsTests
     End Function
 
     Private Shared Function PdfText(ByVal Pdf As String) As String
-        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & Pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        Return p.StandardOutput.ReadToEnd()
+        Dim p = Process.Start(New ProcessStartInfo("pdftotext", """" & Pdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+        ' The page's font sets "ff" (as in a tag like "dff057f8") as one ligature character.
+        Return p.StandardOutput.ReadToEnd().Replace(ChrW(&HFB00), "ff")
     End Function
 
     ' Printed on the PDF printer of stubs/Printer, which writes the page into ~/PDF.
