@@ -10,6 +10,26 @@ Public Class ControllerDriverTests
     Private Const RunDir As String = "/tmp/bioreactor-controllers/"
     Private Const Absent As Integer = 9
 
+    ''' <summary>
+    ''' An OPC server of bin/ that an earlier test started (with -Embedding) polls these ports too
+    ''' until it ends, 2 s after its last client, and its answers would reach the driver under test.
+    ''' So each test first waits for such servers to end.
+    ''' </summary>
+    Public Sub New()
+        Dim until = Now.AddSeconds(30)
+        While Now < until AndAlso Directory.GetDirectories("/proc").Any(Function(d) ReadCommandLine(d).Contains("-Embedding"))
+            Threading.Thread.Sleep(200)
+        End While
+    End Sub
+
+    Private Shared Function ReadCommandLine(ByVal ProcDir As String) As String
+        Try
+            Return File.ReadAllText(Path.Combine(ProcDir, "cmdline"))
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
     Private Shared Function Toggle(ByVal Current As String, ByVal A As String, ByVal B As String) As String
         Return If(CSng(Current) = CSng(A), B, A)
     End Function
