@@ -138,10 +138,11 @@ Public Class BCDataLoggerTests
     Public Sub ProgramResultIsLoggedAtTheBatchInterval()
         AddLoop("Calc")
         Assert.Equal("", moMain.NewBatch(msBatch, moRecipe.RecipeName))
+        ' Stopped first: the new batch's logger, starting on its own thread, saves the default interval.
+        moMain.StopLogger(msBatch)
         Dim oBatch As Batch = Rows("Batch").Cast(Of Batch).Single
         oBatch.DataLogInterval = 4
         moDB.UpdateDb(oBatch, msBatch, "Batch")
-        moMain.StopLogger(msBatch)
         Assert.Equal("", moMain.StartLogger(msBatch))
         Dim iLoop As Decimal = Rows("Loops").Cast(Of Loops).Single.LoopID
         AddBlock("UserLp", AddBlock("Limit", AddBlock("Input", 0, Nothing, "7"), Nothing, "5", "0"), iLoop)
