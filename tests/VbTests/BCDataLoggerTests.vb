@@ -246,9 +246,7 @@ Public Class BCDataLoggerTests
             Assert.Equal("Bad", StatusRow(iLoop9)("Quality"))
 
             For Each sPid As String In Directory.GetDirectories("/proc").Select(AddressOf Path.GetFileName).Where(Function(d) IsNumeric(d))
-                Dim sCmd As String = ""
-                Try : sCmd = File.ReadAllText("/proc/" & sPid & "/cmdline") : Catch : End Try
-                If sCmd.Contains(sDir) Then Process.GetProcessById(CInt(sPid)).Kill()
+                If ControllerDriverTests.ReadCommandLine("/proc/" & sPid).Contains(sDir) Then Process.GetProcessById(CInt(sPid)).Kill()
             Next
             Assert.True(WaitFor(Function() StatusRow(iLoop1)("Quality") = "Bad"))
         Finally

@@ -22,7 +22,7 @@ Public Class ControllerDriverTests
         End While
     End Sub
 
-    Private Shared Function ReadCommandLine(ByVal ProcDir As String) As String
+    Friend Shared Function ReadCommandLine(ByVal ProcDir As String) As String
         Try
             Return File.ReadAllText(Path.Combine(ProcDir, "cmdline"))
         Catch ex As Exception
