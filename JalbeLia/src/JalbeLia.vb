@@ -90,7 +90,7 @@ Public Class JalbeLia
 
 	''' <summary>Constructor</summary>
 	Public Sub New()
-		' A bare file name is used here, so the file lands in the current directory.
+		' The default file name is placed in the assembly directory.
 		If msLogFile = "" Then
 			Dim msPath As String
 			Dim miLoc As Integer = 0
@@ -98,7 +98,7 @@ Public Class JalbeLia
 			msPath = Assembly.GetExecutingAssembly.Location
 			miLoc = InStrRev((msPath.Trim), "\")
 			msPath = Mid(msPath.Trim, 1, miLoc - 1)
-			msLogFile = msDefaultLogFile
+			msLogFile = msPath & "\" & msDefaultLogFile
 		End If
 		CreateLogFile(msLogFile)
 	End Sub
@@ -156,9 +156,8 @@ Public Class JalbeLia
 		EvType = (EvType And miFilterLevel)
 
 		If EvType > 0 Then
-			' Only the exact FILE value writes. FILE combined with other targets, or ALL, writes
-			' nothing.
-			If EvTarget = LogTargets.FILE Then
+			' Any target that includes the FILE flag, ALL among them, writes to the file.
+			If (EvTarget And LogTargets.FILE) = LogTargets.FILE Then
 				' The mutex stays Nothing when CreateLogFile failed, so events are then skipped
 				' silently.
 				If mMutex Is Nothing Then Exit Sub
@@ -186,14 +185,16 @@ Public Class JalbeLia
 				' The mutex is unnamed and belongs to this instance, so it only orders writers
 				' that share this object.
 				mMutex.WaitOne()
+				Dim oLogStream As StreamWriter = Nothing 'Creates or Opens for Append
+				Dim oRead As StreamReader = Nothing
+				Try
 				Dim oFileIO As New FileInfo(msLogFile)
 
 				'Determine now that the file is open if we are rolling the file
-				Dim oLogStream As StreamWriter 'Creates or Opens for Append
 				If Not oFileIO.Exists Then
 					oLogStream = oFileIO.CreateText
 				ElseIf oFileIO.Length > 5120000 Then
-					Dim oRead As StreamReader = oFileIO.OpenText
+					oRead = oFileIO.OpenText
 					Dim msAllData As String = oRead.ReadToEnd
 
 					' Mid is 1-based, so this keeps the text from character Len\2 to the end. For
@@ -217,7 +218,11 @@ Public Class JalbeLia
 					oLogStream.Close()
 				End If
 				oFileIO = Nothing
-				mMutex.ReleaseMutex()
+				Finally
+					If oRead IsNot Nothing Then oRead.Close()
+					If oLogStream IsNot Nothing Then oLogStream.Close()
+					mMutex.ReleaseMutex()
+				End Try
 			End If
 		End If
 	End Sub

@@ -18,4 +18,18 @@ Public Class JalbeLiaTests
         Assert.EndsWith("  port closed", lines(1))
     End Sub
 
+    <Fact>
+    Public Sub LogEventToAllTargetsAlsoWritesItsFile()
+        Dim logFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".log")
+        Dim log As New JalbeLia.JalbeLia(logFile, "Test log ")
+
+        log.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.All, "table missing")
+
+        Dim lines = File.ReadAllLines(logFile)
+        File.Delete(logFile)
+        Assert.Equal(2, lines.Length)
+        Assert.StartsWith("ERROR: ", lines(1))
+        Assert.EndsWith("  table missing", lines(1))
+    End Sub
+
 End Class
