@@ -259,12 +259,12 @@ Public Class SynElement
             ' Presses outside the picture area, such as the text strip below it, skip the
             ' pixel test and are handled normally.
             If (e.X < Width And e.Y < Height) Then    ' if in range...
-                ' Maps the displayed position to the stretched bitmap; "/" gives a Double that
-                ' is rounded on assignment, e.g. x 40 in an 87 px box over a 174 px bitmap
-                ' reads pixel 80.
-                X = (e.X * oBitmap.Width) / Width
-                Y = (e.Y * oBitmap.Height) / Height
+                ' Maps the displayed position to the stretched bitmap; "\" truncates to a whole
+                ' pixel, e.g. x 40 in an 87 px box over a 174 px bitmap reads pixel 80.
+                X = (e.X * oBitmap.Width) \ Width
+                Y = (e.Y * oBitmap.Height) \ Height
                 oClr = oBitmap.GetPixel(X, Y)               ' get the pixel color
+                oBitmap.Dispose()
                 ' moBkClr was read back from the converted bitmap, so both colours come from
                 ' GetPixel and compare alike.
                 If (oClr.Equals(moBkClr)) Then              ' if it is transparent, pass the event to the parent...
@@ -277,6 +277,8 @@ Public Class SynElement
                     mbMouseCapture = True                   ' flags that we have captured the mouse...
                     Return
                 End If
+            Else
+                oBitmap.Dispose()
             End If
         End If
         MyBase.OnMouseDown(e)                               ' otherwise, do the normal stuff...

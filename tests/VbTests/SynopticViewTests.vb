@@ -238,6 +238,16 @@ Public Class SynopticViewTests
         Assert.Equal({300, 300, 420, 360}, {oRow.X1, oRow.Y1, oRow.X2, oRow.Y2})
     End Sub
     <Fact>
+    Public Sub PictureElementIsPressedAtTheLastColumnOfItsPicture()
+        Dim frm As frmSynoptic = NewView()
+        ' A vessel's 32 px picture stretched over 180 px: its last column is background, so the
+        ' press goes on to the form.
+        Dim el As SynElement = Place(frm, "btnVessel", 300, 50)
+        Invoke(el, "OnMouseDown", Mouse(el.Width - 1, 5))
+        Invoke(el, "OnMouseUp", Mouse(el.Width - 1, 5))
+    End Sub
+
+    <Fact>
     Public Sub PropertiesDialogSetsTheElementsLoopParameterAndColour()
         Dim frm As frmSynoptic = NewView()
         Dim el As SynElement = Place(frm, "btnTag", 50, 50)
