@@ -62,6 +62,7 @@ Partial Public Class frmSynoptic
             oForm.Viewname = msViewName
             oForm.ShowDialog()
             sNewName = oForm.Viewname
+            oForm.Dispose()
 
             ' check to see if this view name is already being used
             If Not IsViewnameUsed(sNewName) Then Exit Do
@@ -267,7 +268,7 @@ Partial Public Class frmSynoptic
                 Next j
 
                 ' Error condition - check to see if record write failed
-                If oSegment Is Nothing Then
+                If ctrl.RecordID = -1 Then
                     MsgBox("Add new synoptic record failed")
                     Return
                 End If
@@ -354,7 +355,7 @@ Partial Public Class frmSynoptic
                 Next j
 
                 ' Error condition  - check to see if record write failed
-                If oSegment Is Nothing Then
+                If line.RecordID = -1 Then
                     MsgBox("Add new synoptic line record failed")
                     Return
                 End If
