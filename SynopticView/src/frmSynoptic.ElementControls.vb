@@ -22,9 +22,9 @@ Partial Public Class frmSynoptic
         Dim oTable As DataTable
         Dim ex As Exception
 
-        Cursor = Cursors.WaitCursor
-
         If moDB Is Nothing Then Exit Sub
+
+        Cursor = Cursors.WaitCursor
         If msDBType = "Batch" Then
             Try
                 ' Batches take their start time from the last EFT reset; recipes use the current
