@@ -304,6 +304,7 @@ Partial Public Class frmSynoptic
                 oLine.DrawNoDiag(oGraphics)
             End If
         Next
+        oGraphics.Dispose()
         Refresh()
     End Sub
 
@@ -321,6 +322,7 @@ Partial Public Class frmSynoptic
                 oLine.DrawNoDiag(oGraphics)
             End If
         Next
+        oGraphics.Dispose()
         Refresh()
     End Sub
 
@@ -336,6 +338,7 @@ Partial Public Class frmSynoptic
                 oLine.DrawNoDiag(oGraphics)
             End If
         Next
+        oGraphics.Dispose()
         Refresh()
     End Sub
 
