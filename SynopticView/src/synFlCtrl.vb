@@ -83,8 +83,8 @@ Public Class synFlCtrl
         oPen.Dispose()
 
         oBrush = New SolidBrush(MyBase.Color)
-        ' Two thirds of the strip height in whole pixels, e.g. 18 * 2 \ 3 = 12.
-        oFont = New Font("Arial", oFilterBox.Height * 2 \ 3, FontStyle.Regular, GraphicsUnit.Pixel)
+        ' Two thirds of the strip height in whole pixels, at least 1, e.g. 18 * 2 \ 3 = 12.
+        oFont = New Font("Arial", Max(1, oFilterBox.Height * 2 \ 3), FontStyle.Regular, GraphicsUnit.Pixel)
         e.Graphics.DrawString(msTagText, oFont, oBrush, oFilterBox.Left + 2, oFilterBox.Top + 2)
         oBrush.Dispose()
         oFont.Dispose()

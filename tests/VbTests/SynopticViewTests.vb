@@ -248,6 +248,22 @@ Public Class SynopticViewTests
     End Sub
 
     <Fact>
+    Public Sub FlowControllerWithALoopIsShrunkAndStillPaints()
+        Dim frm As frmSynoptic = NewView()
+        Dim el As SynElement = Place(frm, "btnFlowCtrl", 50, 50)
+        el.Selected = True
+        SetLoop(frm, "Temperature")
+        ' Its bottom handle dragged up to leave it 25 px high; it paints its loop strip.
+        el.Sizers.MouseDownHandler(el.Sizers(7), Mouse(2, 2))
+        el.Sizers.MouseMoveHandler(el.Sizers(7), Mouse(0, 25 - el.Height))
+        el.Sizers.MouseUpHandler(el.Sizers(7), Mouse(0, 0))
+        Assert.Equal(25, el.Height)
+        Using bmp As New Drawing.Bitmap(el.Width, el.Height), g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
+            Invoke(el, "OnPaint", New PaintEventArgs(g, el.ClientRectangle))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PropertiesDialogSetsTheElementsLoopParameterAndColour()
         Dim frm As frmSynoptic = NewView()
         Dim el As SynElement = Place(frm, "btnTag", 50, 50)
