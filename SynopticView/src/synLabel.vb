@@ -40,8 +40,9 @@ Public Class synLabel
     ' shows a dialog to enter text - text appears in label control
     Public Overrides Sub DoCustomPropertyDialog()
         ' display an input box to get the input from the user
-        msLblText = InputBox("Enter label text.", "Synoptic Label", msLblText)
-        ' InputBox returns an empty string on Cancel, so cancelling clears the text.
+        Dim sInput As String = InputBox("Enter label text.", "Synoptic Label", msLblText)
+        ' InputBox returns an empty string on Cancel, so an empty result keeps the text.
+        If sInput <> "" Then msLblText = sInput
         Refresh()
     End Sub
 
