@@ -66,7 +66,7 @@ Public Class synPictureBox
     ''' instead of the full path.
     ''' </summary>
     Public Overrides Sub DoCustomPropertyDialog()
-        Dim myDialog As New OpenFileDialog()
+        Using myDialog As New OpenFileDialog()
         myDialog.Title = "Select Picture File"
         myDialog.InitialDirectory = CurDir()
         myDialog.Filter = "Image Files (*.gif; *.jpg; *.jpeg; *.bmp; *.wmf; *.png)|*.gif; *.jpg; *.jpeg; *.bmp; *.wmf; *.png"
@@ -86,6 +86,7 @@ Public Class synPictureBox
                 MakeBkgndTransparent()
             End If
         End If
+        End Using
     End Sub
 
 #End Region
