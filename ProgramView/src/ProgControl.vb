@@ -350,6 +350,7 @@ Public Class ProgControl
         If Not Subtab Is Nothing Then
             For Each row In Subtab.Rows
                 lngLoopID = CInt(row.Item("LoopID"))
+                Dim iCount As Integer = cmb.Items.Count
                 miCtrlProg = moParent.GetSetPtCtrlElement(ElementType, lngLoopID)
                 ' A result of 0, or this element's own RecordID, keeps the loop in the list. Any
                 ' other record ID leaves the loop out, so a loop already taken by another element
@@ -366,7 +367,7 @@ Public Class ProgControl
                     End If
                 End If
                 If Not moLoopID1 Is Nothing Then
-                    If lngLoopID = moLoopID1 Then
+                    If lngLoopID = moLoopID1 AndAlso cmb.Items.Count > iCount Then
                         cmb.SelectedIndex = cmb.Items.Count - 1
                     End If
                 End If
@@ -1194,6 +1195,7 @@ Public Class ProgControl
                 e.Graphics.DrawString("NOT", fnt, Brushes.Black, rec.Left + 4, _
                             rec.Top + rec.Height \ 2 - 6)
                 If mbPointsOn Then
+                    e.Graphics.FillRectangle(Brushes.Black, moOutX - 4, moOutY - 2, 3, 4)
                     e.Graphics.FillRectangle(Brushes.Black, moInX(0) + 2, moInY(0) - 2, 3, 4)
                 End If
                 If mbInpWarn Then
