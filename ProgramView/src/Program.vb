@@ -356,6 +356,7 @@ Partial Public Class frmProgram
                 If Save Then SaveProgramLinkToDB(pLink)
             End If
         Next
+        G.Dispose()
     End Sub
 
     ''' <summary>
@@ -435,6 +436,9 @@ Partial Public Class frmProgram
                     lLink = colLinks(ctl.InLink(0))
 
                     If lLink Is Nothing Then Return False
+                    Do While colProgCtrl(lLink.InputID) Is Nothing AndAlso colLinks(lLink.InputID) IsNot Nothing
+                        lLink = colLinks(lLink.InputID)
+                    Loop
                     If lLink.InputID = 0 Then Return False
 
                     Dim temp As ProgControl
@@ -459,6 +463,9 @@ Partial Public Class frmProgram
                         lLink = colLinks(ctl.InLink(i))
 
                         If lLink Is Nothing Then Return False
+                        Do While colProgCtrl(lLink.InputID) Is Nothing AndAlso colLinks(lLink.InputID) IsNot Nothing
+                            lLink = colLinks(lLink.InputID)
+                        Loop
                         If lLink.InputID = 0 Then Return False
 
                         Dim temp As ProgControl
@@ -751,6 +758,7 @@ Partial Public Class frmProgram
                 moSelCtrl.ProgramText = frmtimer.ProgramString
                 SaveProgramElementToDB(moSelCtrl)
             End If
+            frmtimer.Dispose()
         ElseIf moSelCtrl.Element = "VB" Then
             Dim frmScriptEng As New VBScriptEngine.clsScriptEng
             frmScriptEng.ScriptCode = moSelCtrl.ProgramText

@@ -209,6 +209,29 @@ Public Class ProgramViewTests
         Assert.Equal(2, Rows().Where(Function(r) r.Element = "Link").Count)
     End Sub
 
+    ' A link dropped on the empty canvas and then continued from its loose end still feeds the block.
+    <Fact>
+    Public Sub SetPtFedThroughAChainOfLinksHasItsInputs()
+        Dim frm = NewView()
+        Dim inp = Place(frm, "btnInp", 40, 60)
+        Dim sp = Place(frm, "btnSP", 300, 60)
+        ClickTool(frm, "btnSelect")
+        [Select](inp)
+        Field(Of ComboBox)(inp, "cmbA").Text = "5"
+        [Select](sp)
+        ClickListItem(Field(Of ComboBox)(sp, "cmbA"), "Temp")
+        ClickCanvas(frm)
+        ClickTool(frm, "btnLink")
+        Mouse(frm, "Down", inp.Left + CInt(inp.OutX), inp.Top + CInt(inp.OutY))
+        Mouse(frm, "Up", 200, 200)
+        If Not CType(Member(frm, "btnLink"), ToolStripButton).Checked Then ClickTool(frm, "btnLink")
+        Mouse(frm, "Down", 200, 200)
+        Mouse(frm, "Up", sp.Left + CInt(sp(0)), sp.Top + CInt(sp.InY(0)))
+        Assert.NotEqual(0, sp.InLink(0))
+        Assert.True(sp.SyntaxOK)
+        Assert.Empty(moMessages)
+    End Sub
+
     <Fact>
     Public Sub BlockFieldsEditedInPlaceAreSaved()
         Dim frm = NewView()
