@@ -279,7 +279,7 @@ Public Class clsLink
         M = CType(Math.Sqrt(X1 * X1 + Y1 * Y1), Single)
 
         ' A line whose color equals the host background keeps that color even when selected.
-        If ((mbSelected) And (miColor <> moHost.BackColor)) = True Then
+        If ((mbSelected) AndAlso ((moHost Is Nothing) OrElse (miColor <> moHost.BackColor))) = True Then
             APen = New Pen(Color.Red, miWidth)
         Else
             APen = New Pen(miColor, miWidth)
@@ -367,6 +367,7 @@ Public Class clsLink
             ABrush = New System.Drawing.SolidBrush(miColor)
             G.FillPath(ABrush, APth)
             ABrush.Dispose()
+            APth.Dispose()
         End If
 
         APen.Dispose()
