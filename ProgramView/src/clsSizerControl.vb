@@ -319,8 +319,13 @@ Public Class clsSizerControl
                 ' Each pass removes the first handle from the list, so taking Item(0) eight times
                 ' removes all eight.
                 oSizer = DirectCast(Item(0), PictureBox)
+                RemoveHandler oSizer.Click, AddressOf ClickHandler
+                RemoveHandler oSizer.MouseMove, AddressOf MouseMoveHandler
+                RemoveHandler oSizer.MouseDown, AddressOf MouseDownHandler
+                RemoveHandler oSizer.MouseUp, AddressOf MouseUpHandler
                 HostForm.Controls.Remove(oSizer)
                 List.Remove(oSizer)
+                oSizer.Dispose()
                 oSizer = Nothing
             Next
         End If
