@@ -167,8 +167,8 @@ Partial Public Class frmProgram
     End Function
 
     Private Sub ReadProgramConfig()
-        Me.Cursor = Cursors.WaitCursor
         If moDB Is Nothing Then Exit Sub
+        Me.Cursor = Cursors.WaitCursor
         Dim BatchConfig As DbSetup.BatchCfg
         Dim sqlinfo As DbSetup.SqlInformation
         'Batch EFT's
@@ -713,6 +713,7 @@ Partial Public Class frmProgram
             tProgram.Input4 = ctrl.InLink(3)
             tProgram.ProgramText = ctrl.ProgramText
             tProgram.Value = ctrl.ElemValue
+            tProgram.Comments = ctrl.Comment
 
             ' Check if we are adding a new record. We use comments to store the string '~New~Prog~Record~'
             If ctrl.RecordID = 0 Then
@@ -749,7 +750,7 @@ Partial Public Class frmProgram
                 Next
 
                 ' Quit if we didn't find the record
-                If tProgram Is Nothing Then
+                If ctrl.RecordID = 0 Then
                     MsgBox("Add new program record failed")
                     Exit Sub
                 End If

@@ -462,6 +462,10 @@ Public Class ProgramViewTests
         Choose(inp, "cmbA", "Temp")
         ClickCanvas(frm)
         CloseView(frm, "Feed")
+        ' A comment stored with the block survives its later saves.
+        Dim r = Row(inp)
+        r.Comments = "Feed pump"
+        moDB.UpdateDb(r, "RecipeDatabase", "Program")
         ' The main window's menu lists the view under its name at once.
         Dim menu = CType(Member(moMain, "mnuPrograms"), ToolStripMenuItem)
         Assert.Contains("Feed", menu.DropDownItems.Cast(Of ToolStripItem).Select(Function(m) m.Text))
@@ -478,6 +482,7 @@ Public Class ProgramViewTests
         frm = OpenView("Feed")
         inp = Assert.Single(Blocks(frm))
         Assert.Equal(New Object() {140, 150, LoopID("Temp")}, New Object() {inp.XPos, inp.YPos, inp.LoopID1})
+        Assert.Equal("Feed pump", Row(inp).Comments)
         Assert.Empty(moMessages)
     End Sub
 
