@@ -73,7 +73,7 @@ Partial Public Class frmProgram
                         Exit For
                     End If
                 Next
-                If program Is Nothing Then
+                If link.RecordID = 0 Then
                     MsgBox("Add new synoptic line record failed")
                     Exit Try
                 End If
@@ -227,6 +227,8 @@ Partial Public Class frmProgram
                     moTopLeftPt.Y = moPlaceTool.Top
                 End If
                 ' Starts the rubber-band drag. MouseUp creates the block only when this is set.
+                miCtrlWidth = 0
+                miCtrlHeight = 0
                 mbDragging = True
             End If
         End If
@@ -589,6 +591,7 @@ Partial Public Class frmProgram
             frm.Viewname = msViewName
             frm.ShowDialog()
             sViewname = frm.Viewname
+            frm.Dispose()
             If IsViewnameUsed(sViewname) Then
                 'Viewname is in use for a different form
                 MsgBox(sViewname & " is already used as a program view name in this " & msDBType & _

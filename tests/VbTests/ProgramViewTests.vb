@@ -232,6 +232,23 @@ Public Class ProgramViewTests
         Assert.Empty(moMessages)
     End Sub
 
+    ' A block placed with a plain click, after one dragged up and left, lands where it was clicked.
+    <Fact>
+    Public Sub BlockPlacedWithAClickAfterADragUpAndLeftLandsWhereClicked()
+        Dim frm = NewView()
+        ClickTool(frm, "btnAdd")
+        Mouse(frm, "Move", 300, 200)
+        Mouse(frm, "Down", 300, 200)
+        Mouse(frm, "Move", 240, 160)
+        Mouse(frm, "Up", 240, 160)
+        ClickTool(frm, "btnAdd")
+        Mouse(frm, "Move", 400, 300)
+        Mouse(frm, "Down", 400, 300)
+        Mouse(frm, "Up", 400, 300)
+        Dim r = Row(Blocks(frm).Last())
+        Assert.Equal({400, 300}, {r.X1, r.Y1})
+    End Sub
+
     <Fact>
     Public Sub BlockFieldsEditedInPlaceAreSaved()
         Dim frm = NewView()
