@@ -32,6 +32,7 @@ Partial Public Class frmProgram
                     TimeProForm.ShowEFT = False
                 End If
                 TimeProForm.ShowDialog()
+                TimeProForm.Dispose()
             ElseIf sender.Element = "VB" Then
                 'Display VBScript code in read only mode
                 Dim VBScriptForm As New VBScriptEngine.clsScriptEng
@@ -135,9 +136,9 @@ Partial Public Class frmProgram
 
             'Display message if necessary
             If msg <> "" Then
-                ' The previous hint form is hidden first so only one hint is ever shown.
+                ' The previous hint form is closed first so only one hint is ever shown.
                 If moErrForm IsNot Nothing Then
-                    moErrForm.Hide()
+                    moErrForm.Close()
                     moErrForm = Nothing
                 End If
                 moErrForm = New frmErrorMsg
@@ -157,9 +158,9 @@ Partial Public Class frmProgram
 
     Private Sub colProgCtrl_Control_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles colProgCtrl.Control_MouseLeave
         'Handles mouse leave events for all program blocks
-        'Hide error form if necessary
+        'Close error form if necessary
         If moErrForm IsNot Nothing Then
-            moErrForm.Hide()
+            moErrForm.Close()
             moErrForm = Nothing
         End If
     End Sub
@@ -234,6 +235,7 @@ Partial Public Class frmProgram
                 pa.Y = moLinkStart.Y - VScrollBar1.Value
                 pb.X = moLinkStop.X - HScrollBar1.Value
                 pb.Y = moLinkStop.Y - VScrollBar1.Value
+                myPen.Dispose()
                 myPen = New Drawing.Pen(Me.BackColor)
                 ' The rubber-band line is erased by drawing over it in the form's back colour.
                 gr.DrawLine(myPen, pa, pb)
@@ -323,6 +325,7 @@ Partial Public Class frmProgram
                                     pt = New Point(x, y)
                                     oLink.PStop = pt
                                     SaveProgramLinkToDB(oLink)
+                                    Exit For
                                 End If
                             End If
                         End If
