@@ -4,7 +4,7 @@ Partial Public Class frmTimepro
     Private miStartHour As Integer = 0
     Private miEndHour As Integer = 2
     Private mfMax As Single = 100.0F
-    Private mfMin As Single = 100.0F
+    Private mfMin As Single = 0.0F
     Private mbRedraw As Boolean = False
     Private mbSorting As Boolean = False
     Private mbReadOnly As Boolean = False
@@ -589,6 +589,7 @@ Partial Public Class frmTimepro
             LabelAxes()
             picPre.Refresh()
         Catch ex As Exception
+            mbSorting = False
 
             'Just don't draw if something goes wrong
         End Try
