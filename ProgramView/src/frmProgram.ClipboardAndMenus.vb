@@ -19,12 +19,15 @@ Partial Public Class frmProgram
         ' status strip. For example, a client area of 800x600 with a 17-pixel scroll bar, a
         ' 25-pixel toolbar and a 22-pixel status strip gives 783x536.
         Dim sz As New Size(Me.ClientSize.Width - Me.VScrollBar1.Width, Me.ClientSize.Height - Me.ToolStrip1.Height - Me.StatusStrip1.Height - Me.HScrollBar1.Height)
+        If Me.memImage IsNot Nothing Then Me.memImage.Dispose()
         Me.memImage = New Bitmap(Me.ClientSize.Width - Me.VScrollBar1.Width, Me.ClientSize.Height - Me.ToolStrip1.Height - Me.StatusStrip1.Height - Me.HScrollBar1.Height, gFrom)
 
         Dim g As Graphics = Graphics.FromImage(Me.memImage)
         ' CopyFromScreen takes pixels from the screen, so any window lying over the canvas is
         ' captured as well.
         g.CopyFromScreen(loc.X, loc.Y, 0, 0, sz)
+        g.Dispose()
+        gFrom.Dispose()
 
         PD = New Printing.PrintDocument()
         PPD = New PrintDialog()
@@ -53,7 +56,7 @@ Partial Public Class frmProgram
 #End Region
 
 #Region "Copy / Cut / Paste"
-    Private Sub CopyToClipboard()
+    Private Function CopyToClipboard() As Boolean
         Dim ExportStr As String
         Dim ctrl As ProgControl
         Dim lnk As clsLink
@@ -94,18 +97,20 @@ Partial Public Class frmProgram
                 End If
             Next
             Clipboard.SetText(ExportStr)
+            Return True
         Catch ex As Exception
             If Not moErrLog Is Nothing Then
                 moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.WindowsEventLog, JalbeLia.JalbeLia.LogTargets.Application, "Error in frmProgram.CopyToClipBoard - " & ex.ToString)
             End If
         End Try
-    End Sub
+        Return False
+    End Function
 
     Private Sub CutToClipboard()
         ' first copy them to the clipboard, then delete them
-        CopyToClipboard()
-        ' CopyToClipboard catches and logs its own errors, so the selected items are deleted even
-        ' when the copy did not succeed.
+        ' CopyToClipboard catches and logs its own errors, so the selected items are deleted only
+        ' when the copy succeeded.
+        If Not CopyToClipboard() Then Exit Sub
         DeleteSelectedControls()
         DeleteSelectedLinks()
     End Sub
@@ -635,12 +640,18 @@ Partial Public Class frmProgram
 
         Dim gFrom As Graphics = Me.CreateGraphics
         Dim sz As New Size(Me.ClientSize.Width - Me.VScrollBar1.Width, Me.ClientSize.Height - Me.ToolStrip1.Height - Me.StatusStrip1.Height - Me.HScrollBar1.Height)
+        If Me.memImage IsNot Nothing Then Me.memImage.Dispose()
         Me.memImage = New Bitmap(Me.ClientSize.Width - Me.VScrollBar1.Width, Me.ClientSize.Height - Me.ToolStrip1.Height - Me.StatusStrip1.Height - Me.HScrollBar1.Height, gFrom)
 
         Dim g As Graphics = Graphics.FromImage(Me.memImage)
         g.CopyFromScreen(loc.X, loc.Y, 0, 0, sz)
+        g.Dispose()
+        gFrom.Dispose()
         ' This is the same canvas region as printing, placed on the clipboard as an image.
         My.Computer.Clipboard.SetImage(Me.memImage)
+        ' The clipboard keeps this bitmap and reads it when the picture is pasted, so the next
+        ' capture must not dispose it.
+        Me.memImage = Nothing
 
     End Sub
 

@@ -445,6 +445,10 @@ Public Class ProgramViewTests
         Clipboard.Clear()
         CType(Member(frm, "btnCopy"), Button).PerformClick()
         Assert.True(Clipboard.ContainsImage())
+        ' Printing again leaves the copied picture usable.
+        moOnDialog = Sub(f) f.BeginInvoke(Sub() CType(f.AcceptButton, Button).PerformClick())
+        CType(Member(frm, "btnPrint"), Button).PerformClick()
+        Assert.True(Clipboard.ContainsImage())
         Assert.Empty(moMessages)
     End Sub
 
