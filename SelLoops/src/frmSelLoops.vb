@@ -223,6 +223,7 @@ Public Class frmSelLoops
     End Sub
 
     'read from EFT table to find last EFT Reset
+    Private mbEFTErrShown As Boolean = False
     Private Function GetLastEFTReset() As Date
         ' Falls back to Date.Now when moDB is missing, when the last row has no valid StartTime,
         ' or when the read fails, which includes an empty table. Elapsed time then shows close to
@@ -244,7 +245,11 @@ Public Class frmSelLoops
                 Return Date.Now
             End If
         Catch oex As Exception
-            MsgBox("Error in ReadLastEFTTReset")
+            ' The timer calls this every second, so the message is shown once per window.
+            If Not mbEFTErrShown Then
+                mbEFTErrShown = True
+                MsgBox("Error in ReadLastEFTTReset")
+            End If
             Return Date.Now
         End Try
     End Function
@@ -369,6 +374,10 @@ Public Class frmSelLoops
                                   JalbeLia.JalbeLia.LogTargets.EventLog, _
                                   "Error in frmSelLoop.BrowseOPCServer get status - " & lResult.ToString)
             End If
+            Try
+                moOPC.Disconnect()
+            Catch ex As Exception
+            End Try
             moOPC = Nothing                         'release the connection
             Exit Sub                                'exit the procedure
         End If
@@ -483,6 +492,10 @@ Public Class frmSelLoops
                                   JalbeLia.JalbeLia.LogTargets.EventLog, _
                                   "Error in frmSelLoop.BrowseNetServer get status - " & lResult.ToString)
             End If
+            Try
+                moOPC.Disconnect()
+            Catch ex As Exception
+            End Try
             moOPC = Nothing                         'release the connection
             Exit Sub                                'exit the procedure
         End If
@@ -590,6 +603,10 @@ Public Class frmSelLoops
                                   JalbeLia.JalbeLia.LogTargets.EventLog, _
                                   "Error in frmSelLoop.BrowseNBSServer get status - " & lResult.ToString)
             End If
+            Try
+                moOPC.Disconnect()
+            Catch ex As Exception
+            End Try
             moOPC = Nothing                         'release the connection
             Exit Sub                                'exit the procedure
         End If
@@ -1808,14 +1825,16 @@ Public Class frmSelLoops
             oLoop.OPCServerTagPV = dgvLoops.Item("OPCServerTagIDPV", Index).Value
             oLoop.OPCServerTagSP = dgvLoops.Item("OPCServerTagIDSP", Index).Value
             oLoop.OPCServerTagUNITS = dgvLoops.Item("OPCServerTagIDUNITS", Index).Value
-            oLoop.OPCServerTagProp = dgvLoops.Item("OPCServerTagIDP", Index).Value
-            oLoop.OPCServerTagIntegral = dgvLoops.Item("OPCServerTagIDI", Index).Value
-            oLoop.OpcServerTagDerivative = dgvLoops.Item("OPCServerTagIDD", Index).Value
-            oLoop.OPCServerTagDeadBand = dgvLoops.Item("OPCServerTagIDDB", Index).Value
-            oLoop.OPCServerTagControlMode = dgvLoops.Item("OPCServerTagIDCM", Index).Value
-            oLoop.OPCServerTagTotalizer = dgvLoops.Item("OPCServerTagIDTotal", Index).Value
-            oLoop.OPCServerTagSPL = dgvLoops.Item("OPCServerTagIDSPL", Index).Value
-            oLoop.OPCServerTagSPH = dgvLoops.Item("OPCServerTagIDSPH", Index).Value
+            If mbHasNewColumns Then
+                oLoop.OPCServerTagProp = dgvLoops.Item("OPCServerTagIDP", Index).Value
+                oLoop.OPCServerTagIntegral = dgvLoops.Item("OPCServerTagIDI", Index).Value
+                oLoop.OpcServerTagDerivative = dgvLoops.Item("OPCServerTagIDD", Index).Value
+                oLoop.OPCServerTagDeadBand = dgvLoops.Item("OPCServerTagIDDB", Index).Value
+                oLoop.OPCServerTagControlMode = dgvLoops.Item("OPCServerTagIDCM", Index).Value
+                oLoop.OPCServerTagTotalizer = dgvLoops.Item("OPCServerTagIDTotal", Index).Value
+                oLoop.OPCServerTagSPL = dgvLoops.Item("OPCServerTagIDSPL", Index).Value
+                oLoop.OPCServerTagSPH = dgvLoops.Item("OPCServerTagIDSPH", Index).Value
+            End If
             oLoop.LoopShutdownable = dgvLoops.Item("LoopShutdownable", Index).Value
             oLoop.LoopShutdown = dgvLoops.Item("LoopShutdown", Index).Value
 
@@ -1954,7 +1973,7 @@ Public Class frmSelLoops
 
             ' Duplicate names are checked across all equipment, unlike NBS loops, which match on
             ' name and equipment.
-            oLoopRows = oLoopTable.Select("LoopName = '" & sLoop & "'")
+            oLoopRows = oLoopTable.Select("LoopName = '" & sLoop.Replace("'", "''") & "'")
 
             Try
                 If oLoopRows.Length = 0 Then        'No row is present
@@ -2185,6 +2204,7 @@ Exit_Add3rdPLpToTable:
             ' is treated as third-party.
             oFile = New IO.StreamReader(sSLFile & "\" & "NBSServerList.txt")
             sServers = UCase(oFile.ReadToEnd)                     'Avioid forcing laters of code to read file multiple times by loading it once.
+            oFile.Close()
             ' This is a case-insensitive substring test on the whole file, so a name that is part
             ' of any text in the file also matches. The file is read on every call, including each
             ' mouse press in the tree.
@@ -2263,14 +2283,16 @@ Exit_Add3rdPLpToTable:
                     oLoopToDelete.OPCServerTagPV = oRow.Cells("OPCServerTagIDPV").Value
                     oLoopToDelete.OPCServerTagSP = oRow.Cells("OPCServerTagIDSP").Value
                     oLoopToDelete.OPCServerTagUNITS = oRow.Cells("OPCServerTagIDUNITS").Value
-                    oLoopToDelete.OPCServerTagProp = oRow.Cells("OPCServerTagIDP").Value
-                    oLoopToDelete.OPCServerTagIntegral = oRow.Cells("OPCServerTagIDI").Value
-                    oLoopToDelete.OpcServerTagDerivative = oRow.Cells("OPCServerTagIDD").Value
-                    oLoopToDelete.OPCServerTagDeadBand = oRow.Cells("OPCServerTagIDDB").Value
-                    oLoopToDelete.OPCServerTagControlMode = oRow.Cells("OPCServerTagIDCM").Value
-                    oLoopToDelete.OPCServerTagTotalizer = oRow.Cells("OPCServerTagIDTotal").Value
-                    oLoopToDelete.OPCServerTagSPL = oRow.Cells("OPCServerTagIDSPL").Value
-                    oLoopToDelete.OPCServerTagSPH = oRow.Cells("OPCServerTagIDSPH").Value
+                    If mbHasNewColumns Then
+                        oLoopToDelete.OPCServerTagProp = oRow.Cells("OPCServerTagIDP").Value
+                        oLoopToDelete.OPCServerTagIntegral = oRow.Cells("OPCServerTagIDI").Value
+                        oLoopToDelete.OpcServerTagDerivative = oRow.Cells("OPCServerTagIDD").Value
+                        oLoopToDelete.OPCServerTagDeadBand = oRow.Cells("OPCServerTagIDDB").Value
+                        oLoopToDelete.OPCServerTagControlMode = oRow.Cells("OPCServerTagIDCM").Value
+                        oLoopToDelete.OPCServerTagTotalizer = oRow.Cells("OPCServerTagIDTotal").Value
+                        oLoopToDelete.OPCServerTagSPL = oRow.Cells("OPCServerTagIDSPL").Value
+                        oLoopToDelete.OPCServerTagSPH = oRow.Cells("OPCServerTagIDSPH").Value
+                    End If
                     oLoopToDelete.InActive = True
                     If msDBType = "Batch" Then
                         moDB.UpdateDb(oLoopToDelete, msDBName, "Loops")
@@ -2341,9 +2363,12 @@ Exit_Add3rdPLpToTable:
         ' The bitmap covers the client area minus the status strip height, so 788 x 473 gives 788
         ' x 451. CopyFromScreen takes screen pixels, so any window over the form is captured too.
         tempSize = New Size(Me.ClientSize.Width, Me.ClientSize.Height - Me.StatusStrip1.Height)
+        If memImage IsNot Nothing Then memImage.Dispose()
         memImage = New Bitmap(Me.ClientSize.Width, Me.ClientSize.Height - Me.StatusStrip1.Height, destGraph)
         tempGraph = Graphics.FromImage(memImage)
         tempGraph.CopyFromScreen(tempLoc.X, tempLoc.Y, 0, 0, tempSize)
+        tempGraph.Dispose()
+        destGraph.Dispose()
         My.Computer.Clipboard.SetImage(memImage)
 
     End Sub
@@ -2362,6 +2387,8 @@ Exit_Add3rdPLpToTable:
         ' The capture is taken before the print dialog opens, so the dialog is not in the image.
         ' PD_PrintPage draws this memImage.
         tempGraph.CopyFromScreen(tempLoc.X, tempLoc.Y, 0, 0, tempSize)
+        tempGraph.Dispose()
+        destGraph.Dispose()
         PD = New Printing.PrintDocument()
         PPD = New PrintDialog
         PPD.Document = PD
@@ -2370,6 +2397,10 @@ Exit_Add3rdPLpToTable:
             PD.Print()
         End If
         PD.Dispose()
+        PPD.Dispose()
+        ' Only the printed image is released: the copy button's image may still be on the clipboard.
+        memImage.Dispose()
+        memImage = Nothing
     End Sub
 
     Private Sub btnCls_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCls.Click

@@ -243,6 +243,20 @@ Public Class SelLoopsTests
         frm.Close()
     End Sub
 
+    <Fact>
+    Public Sub LoopOfDroppedItemsIsAddedUnderANameWithAnApostrophe()
+        Dim frm = StartMain(False)
+        Dim oRecipe As Recipe = frm.FindRecipe("R" & msTag)
+        Dim loops = OpenLoops(frm)
+        Dim lp = Child(Child(ExpandServer(loops, "QUAVOVEX.NBSAFS", Environment.MachineName), "AFS_1"), "Temp")
+        DropOn(Find(Of TextBox)(loops, "txtPV"), Child(lp, "PV"))
+
+        Find(Of TextBox)(loops, "txtLpName").Text = "Operator's temperature"
+        Find(Of Button)(loops, "btnAddItems").PerformClick()
+        Assert.Equal("Operator's temperature", LoopRows("", oRecipe.RecipeID).Rows.Cast(Of DataRow).Single()("AliasName"))
+        frm.Close()
+    End Sub
+
     ' A recipe's loops of controller AFS_1 are assigned to AFS_2 by a double-click on AFS_2 in the
     ' Assign Equipment window; closing it saves them.
     <Fact>
@@ -367,6 +381,25 @@ Public Class SelLoopsTests
         Assert.Contains("Deactivate Loop|B" & msTag & "|" & iLoopID, moNotes)
         Assert.Equal(0, dtStat.Rows.Count)
         Assert.Equal("", frm.StopBatch())
+        frm.Close()
+    End Sub
+
+    ' A running batch whose EFT table is empty: the window, which reads it every second, says so once.
+    <Fact>
+    Public Sub EmptyEFTTableOfARunningBatchIsReportedOnce()
+        Dim frm = StartMain(True)
+        Dim arl As New ArrayList
+        moDB.GetDb(arl, "B" & msTag, "EFT")
+        For Each oEFT As EFT In arl
+            moDB.DeleteDb(oEFT, "B" & msTag, "EFT")
+        Next
+        Dim messages = WithDialogs(Sub()
+                                       OpenLoops(frm)
+                                       Dim tEnd As Date = Now.AddSeconds(4)
+                                       WaitFor(Function() Now > tEnd)
+                                   End Sub)
+        Assert.Single(messages.Where(Function(m) m = "Error in ReadLastEFTTReset"))
+        frm.StopBatch()
         frm.Close()
     End Sub
 
