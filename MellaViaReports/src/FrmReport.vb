@@ -543,10 +543,12 @@ Public Class FrmReport
 
             ' dataLogForm has to exist and the settings dialog has to close before the Display
             ' methods run, since they all read its start and end times and its time format.
+            If dataLogForm IsNot Nothing Then dataLogForm.Dispose()
             dataLogForm = New DataLog.DataLogFrm(currentBatch.BatchName, False, False, "Batch", errorLogger, culture)
             dataLogForm.DataLogInitialize()
             Dim settings As New DataLog.SettingsFrm(currentBatch.BatchName, dataLogForm, errorLogger) ' get values from the time settings
             settings.ShowDialog()
+            settings.Dispose()
             'get All items and display them
             DisplayAllItems()
             DisplayAllLoopParameter()
