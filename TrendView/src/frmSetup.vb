@@ -153,9 +153,9 @@ Public Class frmSetup
     End Sub
 
     Private Function IsThisNumeric(ByVal Value As String) As Boolean
-        ' IsNumeric accepts text with commas, such as "1,000". Any comma is refused here before
-        ' CSng can parse it.
-        If InStr(Value, ",") Then Return False
+        ' IsNumeric accepts text with group separators, such as "1,000". Any group separator of
+        ' the current culture is refused here before CSng can parse it.
+        If InStr(Value, Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberGroupSeparator) Then Return False
         Return IsNumeric(Value)
     End Function
 

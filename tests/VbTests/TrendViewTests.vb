@@ -142,6 +142,28 @@ Partial Public Class TrendViewTests
         Finish()
     End Sub
 
+    ' A fractional limit typed where the decimal separator is a comma (here de-DE).
+    <Fact>
+    Public Sub SetupTakesALimitWithTheCulturesDecimalComma()
+        Dim frm As frmTrend = NewView()
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        WithDialog("frmSetup", Sub(dlg)
+                                   Field(Of ComboBox)(dlg, "cmbLoops").SelectedItem = "Temp"
+                                   Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                                   Try
+                                       Field(Of TextBox)(dlg, "txtMax").Text = "2,5"
+                                       WithDialog("MessageBoxForm", Sub(box) box.Close(), Sub() Field(Of Button)(dlg, "btnOK").PerformClick())
+                                   Finally
+                                       Threading.Thread.CurrentThread.CurrentCulture = oCulture
+                                   End Try
+                                   If dlg.Visible Then Field(Of Button)(dlg, "btnCancel").PerformClick()
+                               End Sub, Sub() Field(Of Button)(frm, "btnLp0").PerformClick())
+        Wait(300)
+
+        Assert.Equal(2.5!, TrendRows(frm).Single(Function(t) t.TrendPOS = 0).DisplayHigh)
+        Finish()
+    End Sub
+
     <Fact>
     Public Sub SetupRefusesANonNumericMinimum()
         Dim frm As TrendView.frmTrend = NewView()
