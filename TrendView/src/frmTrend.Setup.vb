@@ -231,11 +231,13 @@ Partial Public Class frmTrend
         ' The dialog repeats until the name is not used by any other trend view in this batch or
         ' recipe.
         Do
-            With New frmRenameView
+            Using oRenFrm As New frmRenameView
+            With oRenFrm
                 .Viewname = msViewName
                 .ShowDialog()
                 sName = .Viewname
             End With
+            End Using
             If Me.IsViewnameUsed(sName) = True Then
                 MsgBox(sName & " is already used as a trend view name in this " & msDBType & ".  Please enter a unique name.", , "MellaVia Trend View")
             Else
@@ -469,7 +471,7 @@ Partial Public Class frmTrend
                         ' miTimeStart and  miTimeSpan store the current time range
 
                         If Not mbNewForm Then
-                            If Not oRow(iLoopNum).Item("TrendViewName") Is Nothing Then
+                            If Not IsDBNull(oRow(iLoopNum).Item("TrendViewName")) Then
                                 msViewName = oRow(iLoopNum).Item("TrendViewName")
                             Else
                                 msViewName = "Trend View " & miTrendID
@@ -502,6 +504,7 @@ Partial Public Class frmTrend
                             mbShowSPOU = True
                         End If
                         miAxisMode = oRow(iLoopNum).Item("DisplayHigh")
+                        miTimeMode = oRow(iLoopNum).Item("DisplayLow")
 
                     End If
                 Next
@@ -552,7 +555,7 @@ Partial Public Class frmTrend
 
         Try
             '  set up the selections form
-            Dim frmSU As New frmSetup(moErrLog)
+            Using frmSU As New frmSetup(moErrLog)
             ' populate it with the list of loops
             ' quick exit check for read only mode
             If mbReadOnly Then
@@ -655,6 +658,7 @@ Partial Public Class frmTrend
             RefreshLoopButtons()
             Me.Refresh()
             picGraph.Focus()
+            End Using
 
         Catch ex As Exception
             If (moErrLog IsNot Nothing) Then
@@ -869,6 +873,7 @@ Partial Public Class frmTrend
                 moDB.DeleteDb(oData, "RecipeDatabase", "Trend")
             End If
         End If
+        miRecordID(8) = -1
 
     End Sub
 #End Region

@@ -164,6 +164,20 @@ Partial Public Class TrendViewTests
         Finish()
     End Sub
 
+    ' Once every loop is cleared the settings row is deleted; a loop assigned again brings it back.
+    <Fact>
+    Public Sub GraphSettingsAreStoredAgainAfterAllLoopsWereCleared()
+        Dim frm As frmTrend = NewView()
+        AssignLoop(frm, 0, "Temp")
+        AssignLoop(frm, 0, "none")
+        Assert.Empty(TrendRows(frm))
+        AssignLoop(frm, 0, "Temp")
+
+        Raise(Field(Of TextBox)(frm, "txtPV0"), "OnDoubleClick", EventArgs.Empty)
+        Assert.Equal("False", Settings(frm).Param)
+        Finish()
+    End Sub
+
     <Fact>
     Public Sub SetupRefusesANonNumericMinimum()
         Dim frm As TrendView.frmTrend = NewView()
@@ -386,6 +400,23 @@ Partial Public Class TrendViewTests
         Wait(1500)
         Assert.Contains("Reactor " & msTag, frm2.Text)
         Assert.Equal("Temp", Field(Of Button)(frm2, "btnLp0").Text)
+        Finish()
+    End Sub
+
+    <Fact>
+    Public Sub DecimalHoursTimeModeIsKeptWhenTheViewReopens()
+        Dim frm As frmTrend = NewView()
+        AssignLoop(frm, 0, "Temp")
+        Dim iID As Integer = frm.TrendID
+        Field(Of ComboBox)(frm, "cmbTmMode").SelectedIndex = 1
+        Raise(Field(Of ComboBox)(frm, "cmbTmMode"), "OnDropDownClosed", EventArgs.Empty)
+        Assert.Equal(1.0!, Settings(frm).DisplayLow)
+
+        WithDialog("frmRenameView", Sub(dlg) ClickButton(dlg, "OK"), Sub() frm.Close())
+        Assert.Equal("", moMain.OpenTrend(iID))
+        Dim frm2 As frmTrend = moMain.MdiChildren.OfType(Of frmTrend).Single
+        Wait(1500)
+        Assert.Equal("Dec Hrs", Field(Of ComboBox)(frm2, "cmbTmMode").Text)
         Finish()
     End Sub
 
