@@ -432,7 +432,9 @@ Partial Public Class frmTrend
             Dim sPath As String = System.Windows.Forms.Application.StartupPath
             ' The zoom cursor is loaded from ZoomCursor.Cur in the startup folder, so that file
             ' must be deployed with the program.
-            picGraph.Cursor = New System.Windows.Forms.Cursor(sPath & "\ZoomCursor.Cur") 'for bin folder
+            Static oZoomCursor As System.Windows.Forms.Cursor
+            If oZoomCursor Is Nothing Then oZoomCursor = New System.Windows.Forms.Cursor(sPath & "\ZoomCursor.Cur") 'for bin folder
+            picGraph.Cursor = oZoomCursor
             btnZoom.FlatStyle = Windows.Forms.FlatStyle.Flat
             btnZoom.BackColor = Color.Red
             btnZoom.FlatAppearance.BorderColor = Color.Red
@@ -564,6 +566,9 @@ Partial Public Class frmTrend
                         End If 'On anything less than 1 recs, no looping.
                     End If
                 Catch excp As Exception
+                    If moErrLog IsNot Nothing Then
+                        moErrLog.LogEvent(JalbeLia.JalbeLia.LogType.Errs, JalbeLia.JalbeLia.LogTargets.File, "Error in frmTrend.Timer1_Tick - " & excp.ToString)
+                    End If
                 End Try
 
             End If
