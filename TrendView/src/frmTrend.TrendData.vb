@@ -55,6 +55,7 @@ Private Sub BuildTrendDataTable2(ByRef dtTrend As DataTable)
                 iSelList += 1
             End If
         Next
+        If iSelList = 0 Then Exit Sub 'No loops selected for trending
         sWhereClause = sWhereClause & ")"
         sinfo = moDB.GetDb(sFieldList & sWhereClause, dtAllData, msDBName)
         ' Leaves dtTrend as Nothing, so callers must check for Nothing before plotting.
