@@ -287,11 +287,15 @@ Partial Public Class frmTrend
         x.ShowDialog()
 
         'Do not store an event when the "Cancel" button was pressed
-        If x.DialogResult = Windows.Forms.DialogResult.Cancel Then Exit Sub
+        If x.DialogResult = Windows.Forms.DialogResult.Cancel Then
+            x.Dispose()
+            Exit Sub
+        End If
 
         oElog = New DbSetup.UserDefinedEventLog
         'Store the event in the DB 'UserDefinedEventLog' table
         oElog.Comments = x.EventDescription
+        x.Dispose()
         x = Nothing
 
         ' Local clock time; the same value goes to AddEventDataLog so the in-memory entry matches
@@ -335,10 +339,13 @@ Partial Public Class frmTrend
         GrfSize = New Size(Me.ClientSize.Width, iLower - iUpper + 1)
 
         'Match the picture box size of the graphics size
+        If Not memImage Is Nothing Then memImage.Dispose()
         memImage = New Bitmap(Me.ClientSize.Width, iLower - iUpper + 1, MemGb)
+        MemGb.Dispose()
         GrfGb = Graphics.FromImage(memImage)
         ' Copies screen pixels, so anything covering the form at this moment is captured too.
         GrfGb.CopyFromScreen(GrfPt.X, GrfPt.Y, 0, 0, GrfSize)
+        GrfGb.Dispose()
         My.Computer.Clipboard.SetImage(memImage)
 
     End Sub
@@ -364,9 +371,11 @@ Partial Public Class frmTrend
 
         'Match the picture box size of the graphics size
         memImage = New Bitmap(Me.ClientSize.Width, iLower - iUpper + 1, MemGb)
+        MemGb.Dispose()
 
         GrfGb = Graphics.FromImage(memImage)
         GrfGb.CopyFromScreen(GrfPt.X, GrfPt.Y, 0, 0, GrfSize)
+        GrfGb.Dispose()
 
         ' Reassigning PD reattaches PD_PrintPage through WithEvents, and memImage must already
         ' hold the capture.
@@ -380,6 +389,10 @@ Partial Public Class frmTrend
         End If
 
         PD.Dispose()
+        PPD.Dispose()
+        ' Only the printed image is released: the copy button's image may still be on the clipboard.
+        memImage.Dispose()
+        memImage = Nothing
 
     End Sub
 
