@@ -19,7 +19,7 @@ Public Class AfsClass
     Private DevHandle As New List(Of DEVICEHANDLE)
     ''' <summary>
     ''' DeviceLoops holds each device's loops as read from the configuration, indexed by the
-    ''' device's position in the DEVICELIST section.
+    ''' device's position in Devices.
     ''' </summary>
     Private DeviceLoops(1) As LOOPSTRUCT
 
@@ -28,6 +28,7 @@ Public Class AfsClass
     ''' reads and writes are skipped rather than started.
     ''' </summary>
     Private Shared busy As Boolean = False
+    Private mClosed As Boolean = False
     Private Shared mMaxDevices As Integer = 1
     Private Shared Devices As New List(Of DEVICEDEF)
     Private Shared LoopItems As New List(Of LOOPDEF)     'List of loops
@@ -133,15 +134,19 @@ Public Class AfsClass
         mProcName = MethodBase.GetCurrentMethod.Name
         Try
             ' Deleting and recreating the source makes sure it is registered to the NbsAfsOPC log.
-            ' If this throws, the rest of the Try is skipped, so neither the timer handler nor the
-            ' polling thread is set up.
-            If System.Diagnostics.EventLog.SourceExists("AfsOpcSource") = False Then
-                EventLog.CreateEventSource("AfsOpcSource", "NbsAfsOPC")
-            Else
-                EventLog.DeleteEventSource("AfsOpcSource")
-                EventLog.CreateEventSource("AfsOpcSource", "NbsAfsOPC")
+            ' If this throws, the error is logged and the timer handler and polling thread are
+            ' still set up.
+            Try
+                If System.Diagnostics.EventLog.SourceExists("AfsOpcSource") = False Then
+                    EventLog.CreateEventSource("AfsOpcSource", "NbsAfsOPC")
+                Else
+                    EventLog.DeleteEventSource("AfsOpcSource")
+                    EventLog.CreateEventSource("AfsOpcSource", "NbsAfsOPC")
 
-            End If
+                End If
+            Catch exSrc As Exception
+                Logger.LogEvent(LogType.Err, LogTargets.Both, "AFSCom.New: " & exSrc.Message)
+            End Try
             Logger.LogEvent(LogType.Informational, LogTargets.Both, "AFS Comm object created. ")
             AddHandler UpdateTimer.Elapsed, AddressOf UpdateTimerElapsed
             '1 second timer.
@@ -511,7 +516,7 @@ Public Class AfsClass
 
                         End If
                         updatetime = "GetDevice-5.29." & i.ToString
-                        DeviceLoops(i).Loops = tempLoopItems.ToArray
+                        DeviceLoops(Devices.Count).Loops = tempLoopItems.ToArray
                         Devices.Add(tDevice)
                         updatetime = "GetDevice-5.30." & i.ToString
                     End If
@@ -522,6 +527,7 @@ Public Class AfsClass
             Catch ex As Exception
 
                 Logger.LogEvent(LogType.Err, LogTargets.Both, mModName & "." & mProcName & ":Error location " & updatetime & " " & ex.Message)
+                err = FAILED
             End Try
         Else
             err = FAILED
@@ -720,6 +726,7 @@ Public Class AfsClass
             mChannel1.PortName = CStr(ComPortName(1))
             mChannel1.SetupPort()
             mChannel1.Open()
+            mClosed = False
             UpdateTimer.Enabled = True
             ' Channel1thread makes one RefreshTags pass of its own while the timer begins its
             ' ticks.
@@ -780,7 +787,9 @@ Public Class AfsClass
             ' polls lasts its 1 second plus the time the poll takes.
             UpdateTimer.Enabled = False
             Channel1Update()
-            UpdateTimer.Enabled = True
+            If Not mClosed Then
+                UpdateTimer.Enabled = True
+            End If
         Catch ex As Exception
             Logger.LogEvent(LogType.Err, LogTargets.Both, mModName & "." & mProcName & ":" & ex.Message)
         End Try
@@ -938,6 +947,7 @@ Public Class AfsClass
                             While UpdateTags.Count > 0
                                 busy = True
                                 RefreshTagItem(UpdateTags(0).Channel, UpdateTags(0).ID, UpdateTags(0).Device, UpdateTags(0).Tag)
+                                Devices(UpdateTags(0).Device).TagUpdate(UpdateTags(0).Tag, TAGUPDATEDONE) = -1
                                 Devices(UpdateTags(0).Device).TagUpdate(UpdateTags(0).Tag, TAGREFRESH) = OK
                                 UpdateTags.RemoveAt(0)
                             End While
@@ -985,6 +995,7 @@ Public Class AfsClass
                             While UpdateTags.Count > 0
                                 busy = True
                                 RefreshTagItem(UpdateTags(0).Channel, UpdateTags(0).ID, UpdateTags(0).Device, UpdateTags(0).Tag)
+                                Devices(UpdateTags(0).Device).TagUpdate(UpdateTags(0).Tag, TAGUPDATEDONE) = -1
                                 Devices(UpdateTags(0).Device).TagUpdate(UpdateTags(0).Tag, TAGREFRESH) = OK
                                 UpdateTags.RemoveAt(0)
                             End While
@@ -1033,6 +1044,7 @@ Public Class AfsClass
                             If UpdateTags.Count > 0 Then
                                 busy = True
                                 RefreshTagItem(UpdateTags(0).Channel, UpdateTags(0).ID, UpdateTags(0).Device, UpdateTags(0).Tag)
+                                Devices(UpdateTags(0).Device).TagUpdate(UpdateTags(0).Tag, TAGUPDATEDONE) = -1
                                 Devices(UpdateTags(0).Device).TagUpdate(UpdateTags(0).Tag, TAGREFRESH) = OK
                                 UpdateTags.RemoveAt(0)
                                 busy = False
@@ -1083,6 +1095,7 @@ Public Class AfsClass
             End If
         Catch ex As Exception
             Logger.LogEvent(LogType.Err, LogTargets.Both, mModName & "." & mProcName & ":" & ex.Message)
+            busy = False
         End Try
         mProcName = sProcedures.Pop
     End Function
@@ -1143,8 +1156,10 @@ Public Class AfsClass
                             updateOU(Index, "", True)
                             updateUnits(Index, "", True)
                             updateModes(Index, "", True)
-                            updateLock(Index, "", True)
-                            updateUnitInfo(Index, "", True, 0)
+                            If Devices(Index).UnitInfo = True Then
+                                updateLock(Index, "", True)
+                                updateUnitInfo(Index, "", True, 0)
+                            End If
                         End If
                     Else
                         ' When PV answers again, each deactivated tag is made active with
@@ -1362,8 +1377,8 @@ Public Class AfsClass
         Try
             WriteItem.ID = CStr(DevHandle(itemHandle).ID)
             WriteItem.mode = DevHandle(itemHandle).mode
-            SPvalue = Convert.ToDouble(itemValue)
             If itemValue <> "" Then
+                SPvalue = Convert.ToDouble(itemValue)
                 ' Lock values are queued as given; only setpoints are packed into the MS message.
                 If WriteItem.mode = LOCK Then
                     chArr = itemValue
@@ -2131,6 +2146,7 @@ Public Class AfsClass
     ''' Stopping the timer ends the countdown, so no further tags fall due.
     ''' </summary>
     Public Sub Close()
+        mClosed = True
         UpdateTimer.Enabled = False
     End Sub
 

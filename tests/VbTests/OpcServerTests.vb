@@ -25,10 +25,10 @@ Public Class OpcServerTests
         Return results.Select(Function(r) r.HandleServer).ToArray
     End Function
 
-    ''' <summary>Reads the items from the cache until Done holds for them (at most 40 s).</summary>
-    Private Shared Function ReadUntil(ByVal Grp As OpcGroup, ByVal Hs As Integer(), ByVal Done As Func(Of OPCItemState(), Boolean)) As OPCItemState()
+    ''' <summary>Reads the items from the cache until Done holds for them (at most Seconds, 40 s unless told).</summary>
+    Private Shared Function ReadUntil(ByVal Grp As OpcGroup, ByVal Hs As Integer(), ByVal Done As Func(Of OPCItemState(), Boolean), Optional ByVal Seconds As Integer = 40) As OPCItemState()
         Dim states() As OPCItemState = Nothing
-        For i = 1 To 80
+        For i = 1 To Seconds * 2
             Grp.Read(OPCDA.OPCDATASOURCE.OPC_DS_CACHE, Hs, states)
             If Done(states) Then Return states
             Threading.Thread.Sleep(500)
@@ -126,6 +126,66 @@ Public Class OpcServerTests
             RunServerExe(Path.Combine(dir, "NBSAFS.exe"), "/UnregServer")
             Threading.Thread.Sleep(3000)
             Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Copies the server Kind beside its plug-in into a folder of its own, with ProgID
+    ''' QUAVOVEX.Kind.VBTEST on Port and its XML configuration changed by Edit, and registers it.
+    ''' </summary>
+    Private Shared Function CopyServer(ByVal Kind As String, ByVal OldPort As String, ByVal Port As String, ByVal XmlName As String, ByVal Edit As Action(Of XElement)) As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "opc-vbtest-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        For Each f In Directory.GetFiles(BinDir, "*.dll").Concat({Path.Combine(BinDir, Kind & ".exe")})
+            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+        Next
+        File.WriteAllText(Path.Combine(dir, Kind & ".exe.config"), File.ReadAllText(Path.Combine(BinDir, Kind & ".exe.config")) _
+                          .Replace("QUAVOVEX." & Kind, "QUAVOVEX." & Kind & ".VBTEST").Replace(OldPort, Port))
+        Dim xml = XDocument.Load(Path.Combine(BinDir, XmlName))
+        Edit(xml.Root)
+        xml.Save(Path.Combine(dir, XmlName))
+        RunServerExe(Path.Combine(dir, Kind & ".exe"), "/RegServer")
+        Return dir
+    End Function
+
+    Private Shared Sub RemoveServer(ByVal Dir As String, ByVal Kind As String)
+        RunServerExe(Path.Combine(Dir, Kind & ".exe"), "/UnregServer")
+        Threading.Thread.Sleep(3000)
+        Directory.Delete(Dir, True)
+    End Sub
+
+    ''' <summary>Writes Value to the item and waits until the item reads it back from the controller.</summary>
+    Private Shared Function WriteReadsBack(ByVal Grp As OpcGroup, ByVal H As Integer, ByVal Value As Single, Optional ByVal Seconds As Integer = 40) As Boolean
+        Dim errs() As Integer = Nothing
+        Grp.Write({H}, {CObj(Value)}, errs)
+        Assert.Equal(0, errs(0))
+        Dim back = ReadUntil(Grp, {H}, Function(st) st(0).Quality = 192 AndAlso CSng(st(0).DataValue) = Value, Seconds)
+        Return back(0).Quality = 192 AndAlso CSng(back(0).DataValue) = Value
+    End Function
+
+    ''' <summary>
+    ''' An AFS server in update mode 2 (all due reads, then one write per tick) keeps reading its
+    ''' tags: a setpoint written after the first reads comes back from the controller.
+    ''' </summary>
+    <Fact>
+    Public Sub AfsServerInUpdateMode2KeepsReadingTags()
+        Dim dir = CopyServer("NBSAFS", "5111", "5117", "AfsOPC.xml",
+                             Sub(x)
+                                 x.Element("SYSCONFIG").Add(New XElement("item", New XAttribute("key", "update"), New XAttribute("value", "2")))
+                                 x.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "maxdevices").@value = "1"
+                             End Sub)
+        Dim srv As New OpcServer
+        Try
+            Assert.Equal(0, srv.Connect("QUAVOVEX.NBSAFS.VBTEST"))
+            Dim rc As Integer
+            Dim grp = srv.AddGroup("test", True, 500, 1, rc)
+            Dim hs = AddItems(grp, {"AFS_1.pH.SP"})
+            Dim st = ReadUntil(grp, hs, Function(s) s(0).Quality = 192 AndAlso CSng(s(0).DataValue) > 0)
+            Assert.Equal(CShort(192), st(0).Quality)
+            Assert.True(WriteReadsBack(grp, hs(0), If(CSng(st(0).DataValue) = 7.2F, 7.1F, 7.2F)))
+        Finally
+            srv.Disconnect()
+            RemoveServer(dir, "NBSAFS")
         End Try
     End Sub
 End Class
