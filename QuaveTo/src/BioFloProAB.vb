@@ -35,6 +35,8 @@ Public Class BioFloProAB
     Const SPDEFAULT As String = "      "
 
     Private Shared busy As Boolean = False
+    Private Shared RefreshLock As New Object()
+    Private mClosed As Boolean = False
     Const OK As Integer = 0
     Const FAILED As Integer = 1
     Const ACTIVE As Integer = 2
@@ -364,13 +366,14 @@ Public Class BioFloProAB
                         DeviceSpUpdate.TagUpdate(1, 3) = COMTRIES
                         DeviceLoops.Add(DeviceSpUpdate)
                         DevDef.Loops.Add(DeviceSpUpdate)
-                        Me.DeviceLoops(i).Loops = DeviceLoops.ToArray()
+                        Me.DeviceLoops(Devices.Count).Loops = DeviceLoops.ToArray()
                         Devices.Add(DevDef)
                     End If
 
                 Next
 
             Catch ex As Exception
+                GetDevice = &HC0040010
                 Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": " & ex.Message)
             End Try
         Else
@@ -541,6 +544,7 @@ Public Class BioFloProAB
             mChannel1.PortName = ComPortName(1)
             mChannel1.SetupPort()
             mChannel1.Open()
+            mClosed = False
             UpdateTimer.Enabled = True
             ' The thread runs one RefreshTags pass straight away. After that, the timer drives all
             ' polling.
@@ -596,7 +600,9 @@ Public Class BioFloProAB
             ' another pass during a slow serial exchange.
             UpdateTimer.Enabled = False
             Channel1Update()
-            UpdateTimer.Enabled = True
+            If Not mClosed Then
+                UpdateTimer.Enabled = True
+            End If
             Exit Sub
         Catch ex As Exception
             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Bug, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": " & ex.Message)
@@ -611,6 +617,7 @@ Public Class BioFloProAB
         Dim curDevice As Integer = 0
         Dim curTag As Integer = 0
         Dim ErrorStatus As Boolean
+        SyncLock RefreshLock
         Try
 
             'Index of zero equals PV
@@ -693,10 +700,17 @@ Public Class BioFloProAB
                             ErrorStatus = True
                         End If
                         ' ErrorStatus True means the write failed. The entry stays at the head and
-                        ' is tried again on a later pass, and later entries wait behind it.
-                        If Not ErrorStatus Then
-                            SPUpdate.RemoveAt(0)
-                        End If
+                        ' is tried again on a later pass until its tries run out, and later entries
+                        ' wait behind it.
+                        SyncLock SPUpdate
+                            Dim wd As WRITEDATA = SPUpdate(0)
+                            wd.tries -= 1
+                            If Not ErrorStatus Or wd.tries <= 0 Then
+                                SPUpdate.RemoveAt(0)
+                            Else
+                                SPUpdate(0) = wd
+                            End If
+                        End SyncLock
                         busy = False
                         'One cycle of the timer should elapse between repeated requests for a setpoint write.
                         System.Threading.Thread.Sleep(250)
@@ -707,8 +721,10 @@ Public Class BioFloProAB
 
             End While
         Catch ex As Exception
+            busy = False
             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDevice).name & "Error = " & ex.Message)
         End Try
+        End SyncLock
     End Function
     ''' <summary>
     ''' This reads one tag kind for one device and publishes it. CHANNEL1 selects channel 1 and any
@@ -892,9 +908,9 @@ Public Class BioFloProAB
 
         Try
             SPUpdateValue.ID = DevHandle(itemHandle).ID
-            'Make sure that this conversion will not cause any problems
-            ival = Convert.ToDouble(itemValue)
             If itemValue <> "" Then
+                'Make sure that this conversion will not cause any problems
+                ival = Convert.ToDouble(itemValue)
                 SPUpdateValue.newval = True
                 SPUpdateValue.index = itemHandle
                 SPUpdateValue.value = itemValue
@@ -913,7 +929,9 @@ Public Class BioFloProAB
             End If
             'Test for validity
             If SPUpdateValue.newval Then
-                SPUpdate.Add(SPUpdateValue)
+                SyncLock SPUpdate
+                    SPUpdate.Add(SPUpdateValue)
+                End SyncLock
                 Logger.LogEvent(JalbeLia.JalbeLia.LogType.Bug, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Number of setpoint write items = " & SPUpdate.Count.ToString)
             End If
             Return err
@@ -921,7 +939,9 @@ Public Class BioFloProAB
             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": " & ex.Message)
             SPUpdateValue.newval = True
             SPUpdateValue.Quality = OPCQuality.BAD
-            SPUpdate.Add(SPUpdateValue)
+            SyncLock SPUpdate
+                SPUpdate.Add(SPUpdateValue)
+            End SyncLock
             Return 1
         End Try
     End Function
@@ -974,10 +994,10 @@ Public Class BioFloProAB
 
                             End If
                         End With
-                    ElseIf Not IsNumeric(sData1(curtag)) Then
+                    ElseIf Not IsNumeric(sData1(i1)) Then
                         BadPVReading(curDev, varName)
                         Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Tag value " & i1.ToString & " is not numberic.")
-                        If sData1(i1) = 9999 Or sData1(i1) = -60 Then Logger.LogEvent(JalbeLia.JalbeLia.LogType.Bug, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Tag value " & i1.ToString & " is out of range.")
+                        If sData1(i1) = "9999" Or sData1(i1) = "-60" Then Logger.LogEvent(JalbeLia.JalbeLia.LogType.Bug, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Tag value " & i1.ToString & " is out of range.")
                     Else
                         ' 192 is the OPC DA quality for good. Elsewhere, 24 marks a communication
                         ' failure and 0 means bad.
@@ -1088,7 +1108,7 @@ Public Class BioFloProAB
                     varName = (5 * curTag) + SP + devoffset
                     premapindex = (DeviceLoops(curDev).Loops(curTag).Offset - 1)
                     If sValues(premapindex) = "" Then Logger.LogEvent(JalbeLia.JalbeLia.LogType.Bug, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Tag value " & premapindex.ToString & " is blank")
-                    If Not IsNumeric(sValues(curTag)) Then
+                    If Not IsNumeric(sValues(premapindex)) Then
                         Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Tag value " & premapindex.ToString & " is not numeric.")
 
                         BadSPReading(varName)
@@ -1192,7 +1212,7 @@ Public Class BioFloProAB
                 If sValues(premapindex) = "" Then
                     Logger.LogEvent(JalbeLia.JalbeLia.LogType.Bug, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Tag value " & premapindex.ToString & " is blank")
                 End If
-                If Not IsNumeric(sValues(curTag)) Then
+                If Not IsNumeric(sValues(premapindex)) Then
                     BadOUReading(varName)
                     Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Tag value " & premapindex.ToString & " is not numeric.")
 
@@ -1379,7 +1399,7 @@ Public Class BioFloProAB
                 varName = devoffset - 3
                 SetTag(varName, ERRVAL, 24)
                 curTag += 1
-                BadModeReading(varName)
+                BadLockReading(varName)
                 Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Got comm error.")
                 Exit Sub
             End If
@@ -1389,17 +1409,17 @@ Public Class BioFloProAB
             'Check for bad readings
             If sValues(0) = "" Then
                 BadLockReading(varName)
+            Else
+                ' The whole reply text, not one split field, becomes the Lock tag value.
+                SetTag(varName, sdata, 192)
+                mLockFlagErr = 5
             End If
-
-            ' The whole reply text, not one split field, becomes the Lock tag value.
-            SetTag(varName, sdata, 192)
-            mModeFlagErr = 5
             DeviceLoops(curDev).Loops(curTag).TagUpdate(MODE, COMTRIES) = 3
             curTag += +1
 
 
         Catch ex As Exception
-            BadModeReading(varName)
+            BadLockReading(varName)
             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Error, JalbeLia.JalbeLia.LogTargets.File, oClassName & "." & System.Reflection.MethodBase.GetCurrentMethod().Name & ": Device = " & Devices(curDev).name & " Device index = " & curDev.ToString & " Data = " & sdata & " " & ex.Message)
 
 
@@ -1477,6 +1497,7 @@ Public Class BioFloProAB
     ''' This only stops polling. The ports are not closed here.
     ''' </summary>
     Public Sub Close()
+        mClosed = True
         UpdateTimer.Enabled = False
     End Sub
 End Class

@@ -188,4 +188,34 @@ Public Class OpcServerTests
             RemoveServer(dir, "NBSAFS")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A setpoint write to a BioFloPro controller that does not answer (ID 9) does not hold up the
+    ''' writes queued behind it: a setpoint written next to BFP_1 reaches it and comes back (each
+    ''' failed try waits out the controller's timeouts).
+    ''' </summary>
+    <Fact>
+    Public Sub FailedBioFloProWriteDoesNotBlockLaterWrites()
+        Dim dir = CopyServer("BIOFLOPROAB", "5113", "5118", "BioFloProAB.xml",
+                             Sub(x)
+                                 x.Element("Dev6").Elements.Single(Function(e) e.@key = "name").@value = "BFP_9"
+                                 x.Element("Dev6").Elements.Single(Function(e) e.@key = "id").@value = "9"
+                             End Sub)
+        Dim srv As New OpcServer
+        Try
+            Assert.Equal(0, srv.Connect("QUAVOVEX.BIOFLOPROAB.VBTEST"))
+            Dim rc As Integer
+            Dim grp = srv.AddGroup("test", True, 500, 1, rc)
+            Dim hs = AddItems(grp, {"BFP_9.Temp.SP", "BFP_1.Temp.SP"})
+            Dim st = ReadUntil(grp, {hs(1)}, Function(s) s(0).Quality = 192 AndAlso CSng(s(0).DataValue) > 30)
+            Assert.Equal(CShort(192), st(0).Quality)
+            Dim errs() As Integer = Nothing
+            grp.Write({hs(0)}, {CObj(36.0F)}, errs)
+            Assert.Equal(0, errs(0))
+            Assert.True(WriteReadsBack(grp, hs(1), If(CSng(st(0).DataValue) = 36.5F, 37.5F, 36.5F), 90))
+        Finally
+            srv.Disconnect()
+            RemoveServer(dir, "BIOFLOPROAB")
+        End Try
+    End Sub
 End Class
