@@ -22,7 +22,7 @@ Namespace QuaveTo
         Inherits GenericServer
 
         ''' <summary>
-        ''' Loops of one device as read from config, held per config position in DeviceLoops.
+        ''' Loops of one device as read from config, held per Devices position in DeviceLoops.
         ''' </summary>
         Structure LOOPSTRUCT
 
@@ -128,6 +128,12 @@ Namespace QuaveTo
         ''' Pending OPC writes, filled by WriteNewItem and drained and sent by RefreshTags.
         ''' </summary>
         Private Shared SPUpdate As New List(Of WRITEDATA)
+        ''' <summary>
+        ''' Held by WriteNewItem, Close and the timer tick so the write queue and the procedure
+        ''' stack are changed by one thread at a time.
+        ''' </summary>
+        Private Shared ReadOnly mSyncLock As New Object
+        Private mClosed As Boolean = False
 
         ''' <summary>
         ''' Creates the channel 1 object and the scan timer. Ports are not opened and the scan is
@@ -230,6 +236,8 @@ Namespace QuaveTo
 
             ntry = New WRITEDATA
 
+            SyncLock mSyncLock
+
             sProcedures.Push(mProcName)
 
             mProcName = MethodBase.GetCurrentMethod().Name
@@ -240,11 +248,10 @@ Namespace QuaveTo
                 ' the Catch.
                 ntry.ID = DevHandle(itemHandle).ID
 
-                ' Every write value must parse as a number, including lock and shutdown values. An
-                ' empty or non-numeric string throws here and lands in the Catch.
-                SpValue = Convert.ToDouble(itemValue)
-
                 If Not itemValue = "" Then
+                    ' Every write value must parse as a number, including lock and shutdown values. A
+                    ' non-numeric string throws here and lands in the Catch.
+                    SpValue = Convert.ToDouble(itemValue)
                     ntry.newval = True
                     ntry.index = itemHandle
                     ntry.value = itemValue
@@ -287,12 +294,17 @@ Namespace QuaveTo
 
             mProcName = sProcedures.Pop
 
+            End SyncLock
+
             Return ErrNum
 
         End Function
 
         Public Sub Close()
-            UpdateTimer.Enabled = False
+            SyncLock mSyncLock
+                mClosed = True
+                UpdateTimer.Enabled = False
+            End SyncLock
         End Sub
 
         ''' <summary>
@@ -668,10 +680,10 @@ Namespace QuaveTo
 
                             End If
 
-                            ' DeviceLoops is indexed by config position, while Devices only gains
-                            ' entries for sections that are not "none". BuidTags reads
+                            ' DeviceLoops is indexed by the device's position in Devices, so
+                            ' sections marked "none" take no slot. BuidTags reads
                             ' DeviceLoops(j) with j as the position in Devices.
-                            DeviceLoops(count).Loops = tmpLoops.ToArray
+                            DeviceLoops(Devices.Count).Loops = tmpLoops.ToArray
 
                             Devices.Add(tmpDevice)
 
@@ -1043,12 +1055,14 @@ LoadFail:
                 mChannel1.PortOpenFlag = True
                 mChannel1.Open()
                 mChannel1.PortOpenFlag = False
+                mClosed = False
                 UpdateTimer.Enabled = True
                 Channel1thread.Start()
 
                 ' Channel 2 is created only when a second port name was used.
                 If (ComPortName.Count > 1) Then
                     mChannel2 = New NbsAfsModbus.AfsModbus(Logger)
+                    mChannel2.ReadTimeout = mChannel1.ReadTimeout
                     mChannel2.Protocol = NbsProtocols.ModbusRTU
                     mChannel2.PortName = ComPortName(2)
                     mChannel2.SetupPort()
@@ -1075,6 +1089,8 @@ LoadFail:
 
             Dim curDev As Integer = 0
             Dim count As Integer = 0
+
+            SyncLock mSyncLock
 
             sProcedures.Push(mProcName)
 
@@ -1127,7 +1143,9 @@ LoadFail:
 
                 Channel1Update()
 
-                UpdateTimer.Enabled = True
+                If Not mClosed Then
+                    UpdateTimer.Enabled = True
+                End If
 
             Catch ex As Exception
 
@@ -1136,6 +1154,8 @@ LoadFail:
             End Try
 
             mProcName = sProcedures.Pop
+
+            End SyncLock
 
         End Sub
 
@@ -1274,7 +1294,7 @@ LoadFail:
 
                                                     ComErr = mChannel1.UpdateShutdown(Convert.ToInt32(SPUpdate(0).ID), SPUpdate(0).offset, SPUpdate(0).value)
 
-                                                    Devices(curtag).TagUpdate(MODE, TAGREFRESHTIME) = 1
+                                                    Devices(DevHandle(SPUpdate(0).index).device).TagUpdate(MODE, TAGREFRESHTIME) = 1
 
                                                     Logger.LogEvent(JalbeLia.JalbeLia.LogType.Debug, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Port = " & mChannel1.PortName & ", ID = " & SPUpdate(0).ID.ToString & ", Loop shutdown change request made. - Val = " & SPUpdate(0).value.ToString)
 
@@ -1302,7 +1322,7 @@ LoadFail:
 
                                                 Case SHUTDOWN
                                                     ComErr = mChannel2.UpdateShutdown(Convert.ToInt32(SPUpdate(0).ID), SPUpdate(0).offset, SPUpdate(0).value)
-                                                    Devices(curtag).TagUpdate(MODE, TAGREFRESHTIME) = 1
+                                                    Devices(DevHandle(SPUpdate(0).index).device).TagUpdate(MODE, TAGREFRESHTIME) = 1
                                                     Logger.LogEvent(JalbeLia.JalbeLia.LogType.Debug, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Port = " & mChannel2.PortName & ", ID = " & SPUpdate(0).ID.ToString & ", Loop shutdown change request made. - Val = " & SPUpdate(0).value.ToString)
 
                                             End Select
@@ -1312,7 +1332,12 @@ LoadFail:
                                         End If
 
                                         If ComErr Then
-                                            Logger.LogEvent(JalbeLia.JalbeLia.LogType.Debug, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Port = " & port & ", ID = " & SPUpdate(0).ID.ToString & ", Setpoint change request made. - Val = " & SPUpdate(0).value.ToString)
+                                            Logger.LogEvent(JalbeLia.JalbeLia.LogType.Severe, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Port = " & port & ", ID = " & SPUpdate(0).ID.ToString & ", Loop = " & SPUpdate(0).loopname & ", Write request failed. - Val = " & SPUpdate(0).value.ToString & ", Tries left = " & (SPUpdate(0).tries - 1).ToString)
+                                            Dim retry As WRITEDATA = SPUpdate(0)
+                                            retry.tries -= 1
+                                            If retry.tries > 0 Then
+                                                SPUpdate.Insert(1, retry)
+                                            End If
                                         End If
 
                                     Else
@@ -1320,8 +1345,8 @@ LoadFail:
                                         ComErr = True
                                     End If
 
-                                    ' The entry is removed whether or not the send succeeded.
-                                    ' Nothing retries it here.
+                                    ' The entry is removed here. A failed send was put back just
+                                    ' behind it above while tries remain.
                                     SPUpdate.RemoveAt(0)
                                     Thread.Sleep(500) ' Stagger the writes avoid upsetting the device
                                     stop_looping = True
@@ -1339,6 +1364,8 @@ LoadFail:
             Catch ex As Exception
 
                 Logger.LogEvent(JalbeLia.JalbeLia.LogType.Severe, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & "Error = " & ex.Message)
+
+                busy = False
 
             End Try
 
@@ -1875,7 +1902,7 @@ LoadFail:
 
                                 Logger.LogEvent(JalbeLia.JalbeLia.LogType.Severe, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value " & curIndex.ToString & " is not numberic.")
 
-                                If (stringSplit(curIndex) = 9999 Or stringSplit(curIndex) = -60) Then
+                                If (stringSplit(curIndex) = "9999" Or stringSplit(curIndex) = "-60") Then
                                     Logger.LogEvent(JalbeLia.JalbeLia.LogType.Warning, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value " & curIndex.ToString & " is out of range.")
                                 End If
 
@@ -1995,9 +2022,7 @@ LoadFail:
                             BadSPReading(curTag)
                             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Warning, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Tag value " & curIndex.ToString & " is blank")
 
-                        End If
-
-                        If Not (IsNumeric(stringSplit(curIndex))) Then
+                        ElseIf Not (IsNumeric(stringSplit(curIndex))) Then
                             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Severe, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Tag value " & curIndex.ToString & " is not numeric.")
                             BadSPReading(curTag)
                         Else
@@ -2108,9 +2133,7 @@ LoadFail:
                             BadOUReading(curTag)
                             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Warning, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value " & curIndex.ToString & " is blank")
 
-                        End If
-
-                        If Not (IsNumeric(stringSplit(curIndex))) Then
+                        ElseIf Not (IsNumeric(stringSplit(curIndex))) Then
                             BadOUReading(curTag)
                             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Severe, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value " & curIndex.ToString & " is not numeric.")
                         Else
@@ -2217,13 +2240,15 @@ LoadFail:
                             BadUnitsReading(curTag)
                             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Warning, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value " & curIndex.ToString & " is blank")
 
+                        Else
+
+
+                            SetTag(curTag, stringSplit(curIndex), OPCQuality.GOOD)
+
+                            mUnitsFlagErr = MAXBADREADINGS
+                            DeviceLoops(curDev).Loops(curIndex).TagUpdate(3, TAGCOMTRIESINDEX) = COMTRIES
+
                         End If
-
-
-                        SetTag(curTag, stringSplit(curIndex), OPCQuality.GOOD)
-
-                        mUnitsFlagErr = MAXBADREADINGS
-                        DeviceLoops(curDev).Loops(curIndex).TagUpdate(3, TAGCOMTRIESINDEX) = COMTRIES
 
                         curIndex += 1
 
@@ -2318,12 +2343,14 @@ LoadFail:
                             BadModeReading(curTag)
                             Logger.LogEvent(JalbeLia.JalbeLia.LogType.Warning, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value " & curIndex.ToString & " is blank")
 
+                        Else
+
+                            SetTag(curTag, stringSplit(curIndex), OPCQuality.GOOD)
+
+                            mModeFlagErr = MAXBADREADINGS
+                            DeviceLoops(curDev).Loops(curIndex).TagUpdate(4, TAGCOMTRIESINDEX) = COMTRIES
+
                         End If
-
-                        SetTag(curTag, stringSplit(curIndex), OPCQuality.GOOD)
-
-                        mModeFlagErr = MAXBADREADINGS
-                        DeviceLoops(curDev).Loops(curIndex).TagUpdate(4, TAGCOMTRIESINDEX) = COMTRIES
 
                         curIndex += 1
 
@@ -2394,11 +2421,17 @@ LoadFail:
                     curTag = Devices(curDev).Loops(curIndex).TagUpdate(6, DHANDLEINDEX)
                     If stringSplit(0) = "" Then
                         Logger.LogEvent(JalbeLia.JalbeLia.LogType.Warning, JalbeLia.JalbeLia.LogTargets.Both, mModName & "." & mProcName & ": Device = " & Devices(curDev).name & " Tag value  is blank")
+                        If mLockFlagErr > 0 Then
+                            mLockFlagErr -= 1
+                        Else
+                            SetTag(curTag, ERRVAL, OPCQuality.BAD)
+                        End If
+                    Else
+                        SetTag(curTag, stringSplit(0), OPCQuality.GOOD)
+                        mLockFlagErr = MAXBADREADINGS
+                        curIndex = Devices(curDev).numloops
+                        DeviceLoops(curDev).Loops(curIndex).TagUpdate(6, TAGCOMTRIESINDEX) = COMTRIES
                     End If
-                    SetTag(curTag, stringSplit(0), OPCQuality.GOOD)
-                    mLockFlagErr = MAXBADREADINGS
-                    curIndex = Devices(curDev).numloops
-                    DeviceLoops(curDev).Loops(curIndex).TagUpdate(6, TAGCOMTRIESINDEX) = COMTRIES
                 End If
 
             Catch ex As Exception
@@ -2427,11 +2460,11 @@ LoadFail:
 
             mProcName = MethodBase.GetCurrentMethod().Name
 
-            ' The Name handle is looked up, and Type, SoftVer and CtrlVer are reached by adding 1
-            ' each time. This relies on BuidTags adding those four DevHandle entries back to back.
-            curTag = Devices(curDev).Loops(Devices(curDev).numloops + 1).TagUpdate(7, DHANDLEINDEX)
-
             Try
+
+                ' The Name handle is looked up, and Type, SoftVer and CtrlVer are reached by adding 1
+                ' each time. This relies on BuidTags adding those four DevHandle entries back to back.
+                curTag = Devices(curDev).Loops(Devices(curDev).numloops + 1).TagUpdate(7, DHANDLEINDEX)
 
                 curIndex = 0
 
