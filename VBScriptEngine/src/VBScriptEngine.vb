@@ -295,7 +295,7 @@ Public Class clsScriptEng
         Dim wFile As New StreamWriter(arCodeSource(0), False)
         ' The file is rewritten in full each time, with the prefix, user code and suffix in that
         ' order.
-        wFile.Write(mSrcCodePrefix & Source & mSrcCodeSuffix)
+        wFile.Write(mSrcCodePrefix & Source & CStr(IIf(Right(Source, 1) = vbLf, "", vbNewLine)) & mSrcCodeSuffix)
         wFile.Close()
         wFile.Dispose()
         wFile = Nothing
@@ -319,13 +319,18 @@ Public Class clsScriptEng
             If objCompilerResults.Errors.HasErrors Then
                 'Report errors to the user
 
+                Dim objErr As System.CodeDom.Compiler.CompilerError = Nothing
+                For Each objErr In objCompilerResults.Errors
+                    If Not objErr.IsWarning Then Exit For
+                Next
+
                 'Adjust line number for error by presetting line count
-                If objCompilerResults.Errors(0).Line - mPreFxLineCount > mUserLineCount Then
+                If objErr.Line - mPreFxLineCount > mUserLineCount Then
                     ' Only the first compiler error is shown. MsgBox blocks, so this needs a
                     ' thread that can show UI.
                     MsgBox("Syntax error near end of user code - missing 'End If' or 'End Sub' statement.")
                 Else
-                    MsgBox("Error at line " & objCompilerResults.Errors(0).Line - mPreFxLineCount & ", " & objCompilerResults.Errors(0).ErrorText)
+                    MsgBox("Error at line " & objErr.Line - mPreFxLineCount & ", " & objErr.ErrorText)
                 End If
                 Return Nothing
             Else

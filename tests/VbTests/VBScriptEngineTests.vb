@@ -69,6 +69,12 @@ Public Class VBScriptEngineTests
 
         res = eng.RunScript(ElementData(10.0!, 0.0!))
         Assert.Equal(62.0!, CSng(res(0)))
+
+        ' A last line without a line break, as the editor leaves it when the user deletes the final one.
+        eng.ScriptCode = "Public F As Single" & vbCrLf & "Public Sub Main" & vbCrLf & "F = In1 * 2" & vbCrLf & "End Sub"
+        Dim messages = WithDialogs(Sub() res = eng.RunScript(ElementData(10.0!, 0.0!)))
+        Assert.Empty(messages)
+        Assert.Equal(20.0!, CSng(res(0)))
         eng.Dispose()
     End Sub
 
@@ -95,6 +101,22 @@ Public Class VBScriptEngineTests
         Assert.Equal(1, messages.Count)
         Assert.StartsWith("Error at line 3, ", messages(0))
         Assert.Contains("Expression expected", messages(0))
+    End Sub
+
+    <Fact>
+    Public Sub CompileErrorAfterAWarningIsReportedAtTheUsersLine()
+        Dim eng = NewEngine()
+        ' The function without a Return gives a warning, which the compiler lists before the error.
+        eng.ScriptCode = "Public F As Single" & vbCrLf & "Public Function Twice() As Single" & vbCrLf & "End Function" & vbCrLf &
+                         "Public Sub Main" & vbCrLf & "F = In9" & vbCrLf & "End Sub" & vbCrLf
+        Dim asm As Assembly = Nothing
+
+        Dim messages = WithDialogs(Sub() asm = eng.CompileToAssembly())
+
+        Assert.Null(asm)
+        Assert.Equal(1, messages.Count)
+        Assert.StartsWith("Error at line 5, ", messages(0))
+        Assert.Contains("In9", messages(0))
     End Sub
 
     <Fact>
