@@ -123,7 +123,7 @@ Public Class LoopConfig
         End Try
         oXmlRdr.Close()
         oXmlRdr = Nothing
-        Return False
+        Return bStatus
     End Function
 
 End Class
