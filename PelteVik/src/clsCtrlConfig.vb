@@ -126,12 +126,13 @@ Public Class clsCtrlConfig
             Dim i As Integer = 0
             For i = 0 To MAXLOOPS
                 If mLpNames(i) <> "none" Then
-                    i += 1
+                    Continue For
                 Else
                     LpIndex = i.ToString
                     Exit Property
                 End If
             Next
+            LpIndex = i.ToString
         End Get
         Set(ByVal Value As String)
             Index = CInt(Value)
