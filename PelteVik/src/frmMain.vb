@@ -75,7 +75,7 @@ Public Class frmMain
         Dim k As String
         Dim Section As String = ""
         Dim Date1 As String = ""
-        Dim reader As XmlTextReader
+        Dim reader As XmlTextReader = Nothing
         If Not IO.File.Exists(FileName) Then Exit Sub
         Try
             If Mode = "MOD" Then
@@ -221,6 +221,7 @@ Public Class frmMain
             'Close the reader.
             reader.Close()
         Catch ex As Exception
+            If Not reader Is Nothing Then reader.Close()
         End Try
 
     End Sub
@@ -1026,8 +1027,9 @@ Public Class frmMain
                     'otherwise duplicate key exceptions get thrown. So assign a temp ID for now
                     Dim KeyName As String
                     Dim Controller As TCPModbus.clsTCPModbusSkt = CType(AFSdev, TCPModbus.clsTCPModbusSkt)
-                    ' The temporary ID stays in Devices(j).ID, so a later save writes slot + 1 as
-                    ' DeviceID.
+                    ' A configured ID is kept in SavedID and put back after the query. A new
+                    ' controller has ID -1 (none) and keeps slot + 1, which is saved as DeviceID.
+                    Dim SavedID As Integer = Devices(j).ID
                     Devices(j).ID = j + 1
 
                     For i = 0 To Devices(j).LpMax
@@ -1045,6 +1047,7 @@ Public Class frmMain
                         Next
                     End If
                     Controller.Dispose()
+                    If SavedID > 0 Then Devices(j).ID = SavedID
                     Controller = Nothing
                     AFSdev = Nothing
                     Threading.Thread.Sleep(2000)

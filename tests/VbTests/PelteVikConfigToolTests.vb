@@ -199,6 +199,22 @@ Public Class PelteVikConfigToolTests
     End Sub
 
     <Fact>
+    Public Sub RefreshAndSaveKeepTheConfiguredIdOfATcpController()
+        AddTcp("TcpPelteVik")
+        Ctl(Of Button)(moMain, "cmdSave").PerformClick()
+        File.WriteAllText(TCPMODFILE, File.ReadAllText(TCPMODFILE).Replace("key=""DeviceID"" value=""1""", "key=""DeviceID"" value=""7"""))
+
+        ' The tool started again reads the file and refreshes the controller's status.
+        Using again As New frmMain
+            again.SetStartForm(New Form)
+            again.Show()
+            Assert.Equal("TcpPelteVik" & vbTab & "127.0.0.1:5020" & vbTab & "TCPMOD" & vbTab & "7" & vbTab & "Active" & vbTab, Assert.Single(Ctl(Of ListBox)(again, "lstDevices").Items.Cast(Of String).Skip(1)))
+            Ctl(Of Button)(again, "cmdSave").PerformClick()
+        End Using
+        Assert.Equal("7", New INIXMLReader.INIReader().GetXMLSection("TCP_DEVICE", "DeviceID", TCPMODFILE))
+    End Sub
+
+    <Fact>
     Public Sub CloseAsksToSaveUnsavedChanges()
         Click("cmdRmvAll", "Yes")
         Dim messages = Click("cmdClose", "Cancel")
