@@ -81,8 +81,8 @@ Public Class synFilter
         oPen.Dispose()
 
         oBrush = New SolidBrush(MyBase.Color)
-        ' Font is two thirds of the strip height in whole pixels, e.g. 25 * 2 \ 3 = 16.
-        oFont = New Font("Arial", oFilterBox.Height * 2 \ 3, FontStyle.Regular, GraphicsUnit.Pixel)
+        ' Font is two thirds of the strip height in whole pixels, at least 1, e.g. 25 * 2 \ 3 = 16.
+        oFont = New Font("Arial", Max(1, oFilterBox.Height * 2 \ 3), FontStyle.Regular, GraphicsUnit.Pixel)
         e.Graphics.DrawString(msTagText, oFont, oBrush, oFilterBox.Left + 2, oFilterBox.Top + 2)
         oBrush.Dispose()
         oFont.Dispose()
