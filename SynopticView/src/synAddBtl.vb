@@ -59,7 +59,7 @@ Public Class synAddBtl
         oPen.Dispose()
 
         oBrush = New SolidBrush(MyBase.Color)
-        oFont = New Font("Arial", (orRect.Height * 2.0!) \ 3, FontStyle.Regular, GraphicsUnit.Pixel)
+        oFont = New Font("Arial", Math.Max(1, (orRect.Height * 2.0!) \ 3), FontStyle.Regular, GraphicsUnit.Pixel)
 
         e.Graphics.DrawString(msTagText, oFont, oBrush, orRect.Left + 2, orRect.Top + 2)
 
