@@ -2040,8 +2040,8 @@ Public Class AfsClass
         sProcedures.Push(mProcName)
         mProcName = MethodBase.GetCurrentMethod.Name
         Dim ibaseIndex As Integer = CalcLoopBaseIndex(curDev)
-        ' The four values go to the indices one to four past the lock index. A device with base 0
-        ' and 3 loops gives 16 to 19.
+        ' The four values go to Name, Type, SoftVer and CtrlVer, right after the loops' items. A
+        ' device with base 0 and 3 loops gives 15 to 18.
         ibaseIndex += (Devices(curDev).numloops * (MAXDEVITEMS - 2)) - 1 ' no Lock item: Name is right after the loops
         Try
             lIndex = 0
