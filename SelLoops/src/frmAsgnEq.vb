@@ -577,6 +577,7 @@ Public Class frmAsgnEq
             'Just read the file and see if the server is in the list
             Dim sr As New StreamReader(sPath & "\NBSServerList.txt")
             Dim Servers As String = UCase(sr.ReadToEnd)
+            sr.Close()
 
             ' This is a case-insensitive substring test on the whole file, so a name contained in
             ' a longer listed name also counts. A missing file logs an error and returns False.
@@ -653,6 +654,10 @@ Public Class frmAsgnEq
             If Not moErrLog Is Nothing Then moErrLog.LogEvent( _
                 LogType.ErrorOccur, LogTargets.LogFile, _
                 "Error in frmSelLoop.BrowseOPCServer get status - " & rc.ToString)
+            Try
+                moOPC.Disconnect()
+            Catch ex As Exception
+            End Try
             moOPC = Nothing
             Exit Sub
         End If
@@ -744,6 +749,10 @@ Public Class frmAsgnEq
             If Not moErrLog Is Nothing Then moErrLog.LogEvent( _
                 LogType.ErrorOccur, LogTargets.LogFile, _
                 "Error in frmSelLoop.BrowseNetServer get status - " & rc.ToString)
+            Try
+                moOPC.Disconnect()
+            Catch ex As Exception
+            End Try
             moOPC = Nothing
             Exit Sub
         End If
@@ -835,6 +844,10 @@ Public Class frmAsgnEq
             If Not moErrLog Is Nothing Then moErrLog.LogEvent( _
                 LogType.ErrorOccur, LogTargets.LogFile, _
                 "Error in frmSelLoop.BrowseNBSServer get status - " & rc.ToString)
+            Try
+                moOPC.Disconnect()
+            Catch ex As Exception
+            End Try
             moOPC = Nothing
             Exit Sub
         End If
