@@ -88,19 +88,24 @@ namespace DbSetup
                                 }
                                 // These indexes are offset by recipenumber, so any column inserted
                                 // before RecipeID must also change the base numbers below.
-                                dr[14 + recipenumber] = lObj.OPCServerTagProp;
-                                dr[15 + recipenumber] = lObj.OPCServerTagIntegral;
-                                dr[16 + recipenumber] = lObj.OpcServerTagDerivative;
-                                dr[17 + recipenumber] = lObj.OPCServerTagDeadBand;
-                                dr[18 + recipenumber] = lObj.OPCServerTagControlMode;
-                                dr[19 + recipenumber] = lObj.OPCServerTagTotalizer;
-                                dr[20 + recipenumber] = lObj.OPCServerTagSPL;
-                                dr[21 + recipenumber] = lObj.OPCServerTagSPH;
-                                dr[22 + recipenumber] = lObj.Unused1;
-                                dr[23 + recipenumber] = lObj.Unused2;
-                                dr[24 + recipenumber] = lObj.Unused3;
-                                dr[25 + recipenumber] = lObj.Unused4;
-                                dr[26 + recipenumber] = lObj.Unused5;
+                                // An older Loops table lacks these columns, so they are written only when it has them,
+                                // as frmSelLoops reads them only then.
+                                if (tableObj.Columns.Count > 16)
+                                {
+                                    dr[14 + recipenumber] = lObj.OPCServerTagProp;
+                                    dr[15 + recipenumber] = lObj.OPCServerTagIntegral;
+                                    dr[16 + recipenumber] = lObj.OpcServerTagDerivative;
+                                    dr[17 + recipenumber] = lObj.OPCServerTagDeadBand;
+                                    dr[18 + recipenumber] = lObj.OPCServerTagControlMode;
+                                    dr[19 + recipenumber] = lObj.OPCServerTagTotalizer;
+                                    dr[20 + recipenumber] = lObj.OPCServerTagSPL;
+                                    dr[21 + recipenumber] = lObj.OPCServerTagSPH;
+                                    dr[22 + recipenumber] = lObj.Unused1;
+                                    dr[23 + recipenumber] = lObj.Unused2;
+                                    dr[24 + recipenumber] = lObj.Unused3;
+                                    dr[25 + recipenumber] = lObj.Unused4;
+                                    dr[26 + recipenumber] = lObj.Unused5;
+                                }
                                 // Update is called inside the loop, so each matching row is saved
                                 // as soon as it is filled. Update also accepts the changes, so a
                                 // later Update for a duplicate ID counts only the newly changed
