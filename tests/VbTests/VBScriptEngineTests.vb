@@ -101,17 +101,12 @@ Public Class VBScriptEngineTests
         Assert.Equal(1, messages.Count)
         Assert.StartsWith("Error at line 3, ", messages(0))
         Assert.Contains("Expression expected", messages(0))
-    End Sub
 
-    <Fact>
-    Public Sub CompileErrorAfterAWarningIsReportedAtTheUsersLine()
-        Dim eng = NewEngine()
         ' The function without a Return gives a warning, which the compiler lists before the error.
         eng.ScriptCode = "Public F As Single" & vbCrLf & "Public Function Twice() As Single" & vbCrLf & "End Function" & vbCrLf &
                          "Public Sub Main" & vbCrLf & "F = In9" & vbCrLf & "End Sub" & vbCrLf
-        Dim asm As Assembly = Nothing
 
-        Dim messages = WithDialogs(Sub() asm = eng.CompileToAssembly())
+        messages = WithDialogs(Sub() asm = eng.CompileToAssembly())
 
         Assert.Null(asm)
         Assert.Equal(1, messages.Count)
