@@ -97,20 +97,13 @@ Public Class OpcServerTests
     ''' </summary>
     <Fact>
     Public Sub ControllerThatDoesNotAnswerHasBadQuality()
-        Dim dir = Path.Combine(Path.GetTempPath(), "opc-vbtest-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(dir)
-        For Each f In Directory.GetFiles(BinDir, "*.dll").Concat({Path.Combine(BinDir, "NBSAFS.exe")})
-            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
-        Next
-        File.WriteAllText(Path.Combine(dir, "NBSAFS.exe.config"), File.ReadAllText(Path.Combine(BinDir, "NBSAFS.exe.config")) _
-                          .Replace("QUAVOVEX.NBSAFS", "QUAVOVEX.NBSAFS.VBTEST").Replace("5111", "5119"))
-        Dim xml = XDocument.Load(Path.Combine(BinDir, "AfsOPC.xml"))
-        xml.Root.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "maxdevices").@value = "1"
-        xml.Root.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "comtimeout").@value = "200"
-        xml.Root.Element("Dev1").Elements.Single(Function(e) e.@key = "name").@value = "AFS_9"
-        xml.Root.Element("Dev1").Elements.Single(Function(e) e.@key = "id").@value = "9"
-        xml.Save(Path.Combine(dir, "AfsOPC.xml"))
-        RunServerExe(Path.Combine(dir, "NBSAFS.exe"), "/RegServer")
+        Dim dir = CopyServer("NBSAFS", "5111", "5119", "AfsOPC.xml",
+                             Sub(x)
+                                 x.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "maxdevices").@value = "1"
+                                 x.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "comtimeout").@value = "200"
+                                 x.Element("Dev1").Elements.Single(Function(e) e.@key = "name").@value = "AFS_9"
+                                 x.Element("Dev1").Elements.Single(Function(e) e.@key = "id").@value = "9"
+                             End Sub)
 
         Dim srv As New OpcServer
         Try
@@ -123,9 +116,7 @@ Public Class OpcServerTests
             Assert.Equal("-Err-", st(0).DataValue)
         Finally
             srv.Disconnect()
-            RunServerExe(Path.Combine(dir, "NBSAFS.exe"), "/UnregServer")
-            Threading.Thread.Sleep(3000)
-            Directory.Delete(dir, True)
+            RemoveServer(dir, "NBSAFS")
         End Try
     End Sub
 
