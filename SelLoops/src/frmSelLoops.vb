@@ -222,8 +222,9 @@ Public Class frmSelLoops
         Refresh()
     End Sub
 
-    'read from EFT table to find last EFT Reset
     Private mbEFTErrShown As Boolean = False
+
+    'read from EFT table to find last EFT Reset
     Private Function GetLastEFTReset() As Date
         ' Falls back to Date.Now when moDB is missing, when the last row has no valid StartTime,
         ' or when the read fails, which includes an empty table. Elapsed time then shows close to

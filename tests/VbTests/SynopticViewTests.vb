@@ -237,6 +237,7 @@ Public Class SynopticViewTests
         oRow = Rows(frm).Single(Function(r) r.Element = "Line")
         Assert.Equal({300, 300, 420, 360}, {oRow.X1, oRow.Y1, oRow.X2, oRow.Y2})
     End Sub
+
     <Fact>
     Public Sub PictureElementIsPressedAtTheLastColumnOfItsPicture()
         Dim frm As frmSynoptic = NewView()
