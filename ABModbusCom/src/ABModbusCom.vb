@@ -462,6 +462,7 @@ Public Class ABModbusCom
             Return err
 
         End If
+        Return err
 
     End Function
 
@@ -638,6 +639,7 @@ Public Class ABModbusCom
         Try
             ' The list is loaded once and reused. A missing list is retried on every call until it
             ' loads.
+            err = False
             If sModes = Nothing Then
                 err = DefinedControlModes()
             End If
@@ -691,6 +693,7 @@ Public Class ABModbusCom
             Dim iByte As Integer
             Dim sUnitsValues() As String
 
+            err = False
             If sEngineeringUnits = Nothing Then
                 err = GetLoopnames(DeviceID)
             End If

@@ -241,7 +241,7 @@ Public Class frmSearch
         Dim AfsModbus As Object = Nothing
         Dim tmpFont As System.Drawing.Font
         Dim DevName As String
-        Dim COMREQ(16) As Boolean
+        Dim COMREQ(256) As Boolean
         Dim ToPort As Integer
         Dim CommPort As Integer
         Dim CommList As String
@@ -346,12 +346,12 @@ Public Class frmSearch
                 btnBack.Visible = True
                 Exit Sub
             Else
-                For I As Integer = 0 To 16
+                For I As Integer = 0 To 256
                     COMREQ(I) = False
                 Next
                 CommPort = 0
                 CommList = ""
-                For I As Integer = 0 To 15
+                For I As Integer = 0 To 31
                     ' Free slots ("none") and the controller being edited are skipped, so an
                     ' edited controller does not count against its own port limits.
                     If QUAVOVEXCfg.Devices(I).DevID <> "none" And QUAVOVEXCfg.Devices(I).DevID <> mCtrlr.DevID Then
@@ -387,7 +387,7 @@ Public Class frmSearch
                 Else
                     'check for maximum number of com ports (3 only).
                     CommPort = 0
-                    For I As Integer = 1 To 16
+                    For I As Integer = 1 To 256
                         If COMREQ(I) Then CommPort += 1
                     Next
                     If CommPort >= 3 Then
@@ -413,26 +413,26 @@ Public Class frmSearch
             If optAfs_Add.Checked Then
                 ' Each protocol has its own valid ID range: AFS 0..99, Modbus 0..31, BioFloProAB
                 ' 0..255.
-                If CInt(txtID.Text) < 0 Or CInt(txtID.Text) > 99 Then
+                If Not IsNumeric(txtID.Text) OrElse (CInt(txtID.Text) < 0 Or CInt(txtID.Text) > 99) Then
                     MsgBox("Valid ID numbers for AFS protocol are 0 to 99.")
                     Exit Sub
                 End If
 
             ElseIf optModbus_Add.Checked Then
-                If CInt(txtID.Text) < 0 Or CInt(txtID.Text) > 31 Then
+                If Not IsNumeric(txtID.Text) OrElse (CInt(txtID.Text) < 0 Or CInt(txtID.Text) > 31) Then
                     MsgBox("Valid ID numbers for Modbus protocol are 0 to 31.")
                     Exit Sub
                 End If
 
             ElseIf optBioFloProAB_Add.Checked Then
-                If CInt(txtID.Text) < 0 Or CInt(txtID.Text) > 255 Then
+                If Not IsNumeric(txtID.Text) OrElse (CInt(txtID.Text) < 0 Or CInt(txtID.Text) > 255) Then
                     MsgBox("Valid ID numbers for BioFloProAB protocol are 0 to 255.")
                     Exit Sub
                 End If
             End If
 
             'Check to see if the Controller ID already exists.
-            For I As Integer = 0 To 15
+            For I As Integer = 0 To 31
                 If QUAVOVEXCfg.Devices(I).DevID <> "none" And QUAVOVEXCfg.Devices(I).DevID <> mCtrlr.DevID Then
                     ' IDs must be unique per port, whatever the protocol.
                     If QUAVOVEXCfg.Devices(I).ID = CInt(txtID.Text) And Port = QUAVOVEXCfg.Devices(I).Port Then
@@ -472,8 +472,8 @@ Public Class frmSearch
 
         ElseIf btnSearch.Text = "Finish" And TabControl.SelectedIndex = TNAME Then
             ctrlName = txtControllerName.Text
-            'Test to ensure the Name only contain an alphanumeric character.
-            If Regex.Match(txtControllerName.Text, "^[a-zA-Z0-9]*$").Success Then
+            'Test to ensure the Name only contains alphanumeric characters and spaces, as the suggested "Controller 5A" does.
+            If Regex.Match(txtControllerName.Text, "^[a-zA-Z0-9 ]*$").Success Then
                 'test for a unique name unless it is the same as the current
                 'OK to save name now
                 If ctrlName = mCtrlr.Name Or GetControllerByName(ctrlName) Is Nothing Then

@@ -677,10 +677,7 @@ Public Class BioFloProAB
                             ElseIf SPUpdate(0).channel = CHANNEL2 Then
                                 Select Case SPUpdate(0).mode
                                     Case 1
-                                        ' Channel 2 is passed the zero-based loop offset doubled,
-                                        ' while channel 1 is passed it unchanged. For Offset 3
-                                        ' that is 4 on channel 2 and 2 on channel 1.
-                                        ErrorStatus = mChannel2.UpdateSetpoints(Convert.ToInt32(SPUpdate(0).ID), (SPUpdate(0).offset - 1) * 2, SPUpdate(0).value)
+                                        ErrorStatus = mChannel2.UpdateSetpoints(Convert.ToInt32(SPUpdate(0).ID), SPUpdate(0).offset - 1, SPUpdate(0).value)
                                         Devices(DevHandle(SPUpdate(0).index).device).TagUpdate(SP, TAGREFRESHTIME) = TAGREFRESHTIME
                                     Case 5
                                         ErrorStatus = mChannel2.SetLock(Convert.ToInt32(SPUpdate(0).ID), SPUpdate(0).value)

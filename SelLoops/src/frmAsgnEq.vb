@@ -392,7 +392,7 @@ Public Class frmAsgnEq
             Next
             'expand the first server
             moOPC = New OPCDA.NET.OpcServer()
-            moOPC.Connect(ServerList(0))
+            If ServerList.Length > 0 Then moOPC.Connect(ServerList(0))
 
 
             moItemTree = New BrowseTree(moOPC)

@@ -287,9 +287,7 @@ Public Class frmSelLoops
                 'appear when items are browsed.
             Next i
             moOPC = New OPCDA.NET.OpcServer()           'creates a connection to an OPC server
-            ' With no local servers, sServers(0) throws and the Network Servers branch is never
-            ' added.
-            moOPC.Connect(sServers(0))                  'save a default connection for deleting nodes
+            If sServers.Length > 0 Then moOPC.Connect(sServers(0)) 'save a default connection for deleting nodes
             moItemTree = New OPCDA.NET.BrowseTree(moOPC)
             tvOPC.ImageList = moItemTree.ImageList
             oRoot = tvOPC.Nodes.Add("Network Servers")

@@ -225,9 +225,8 @@ Partial Public Class frmSynoptic
 
     ''' <summary>
     ''' This consumes input because InpStr is ByRef. For example, "12|PV|" returns "12" and leaves
-    ''' "PV|". An empty field ("|PV|") or a last field with no trailing "|" returns "" and leaves
-    ''' the input unchanged. Every later call on that record then also returns "", so the remaining
-    ''' fields keep their defaults.
+    ''' "PV|", and an empty field ("|PV|") returns "" and leaves "PV|". A last field with no
+    ''' trailing "|" returns "" and leaves the input unchanged.
     ''' </summary>
     Private Function GetNextStringSegment(ByRef InpStr As String) As String
         '
@@ -249,7 +248,7 @@ Partial Public Class frmSynoptic
 
                 ' Find the next "|" separator and, if it exists, create the segment substring
                 liSeparatorLoc = InStr(InpStr, "|")
-                If liSeparatorLoc > 1 Then
+                If liSeparatorLoc > 0 Then
                     lsSeg = Microsoft.VisualBasic.Left(InpStr, liSeparatorLoc - 1)
 
                     ' Truncate the original string to remove the previously found substring

@@ -106,6 +106,10 @@ Public Class ControllerDriverTests
 
             ' A search takes a failed GetLoopnames as "no controller at this ID".
             Assert.True(ab.GetLoopnames(Absent))
+            ' A failed call leaves the next one to its own result; a lock value other than 0 or 1 fails.
+            Assert.False(ab.GetControlModes(1))
+            Assert.True(ab.SetLock(1, 2))
+            Assert.False(ab.GetUnits(1))
         Finally
             ab.Close()
         End Try

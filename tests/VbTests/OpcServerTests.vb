@@ -209,4 +209,27 @@ Public Class OpcServerTests
             RemoveServer(dir, "BIOFLOPROAB")
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A BioFloPro controller on the server's second port (BFP_2 moved to rtu1) takes a setpoint
+    ''' written to its second loop.
+    ''' </summary>
+    <Fact>
+    Public Sub BioFloProControllerOnTheSecondPortTakesTheSetpointOfItsSecondLoop()
+        Dim dir = CopyServer("BIOFLOPROAB", "5113", "5116", "BioFloProAB.xml",
+                             Sub(x) x.Element("Dev6").Elements.Single(Function(e) e.@key = "port").@value = "/tmp/bioreactor-controllers/rtu1")
+        Dim srv As New OpcServer
+        Try
+            Assert.Equal(0, srv.Connect("QUAVOVEX.BIOFLOPROAB.VBTEST"))
+            Dim rc As Integer
+            Dim grp = srv.AddGroup("test", True, 500, 1, rc)
+            Dim hs = AddItems(grp, {"BFP_2.pH.SP"})
+            Dim st = ReadUntil(grp, hs, Function(s) s(0).Quality = 192 AndAlso CSng(s(0).DataValue) > 0)
+            Assert.Equal(CShort(192), st(0).Quality)
+            Assert.True(WriteReadsBack(grp, hs(0), If(CSng(st(0).DataValue) = 7.2F, 7.1F, 7.2F)))
+        Finally
+            srv.Disconnect()
+            RemoveServer(dir, "BIOFLOPROAB")
+        End Try
+    End Sub
 End Class

@@ -198,6 +198,31 @@ Public Class PelteVikConfigToolTests
         End Try
     End Sub
 
+    ' Add on a serial port: the wizard checks the port and the ID against controllers in every slot
+    ' (slot 17 on the same port, slot 2 on COM17), refuses a non-numeric ID and takes the name it suggests.
+    <Fact>
+    Public Sub AddedSerialControllerIsCheckedAgainstEverySlotAndSavedUnderItsSuggestedName()
+        Dim port As String = RunDir & "rtu0"
+        Devices(16) = New clsCtrlConfig("Dev17", "MOD") With {.Port = port, .ID = 1, .Name = "Slot17"}
+        Devices(1) = New clsCtrlConfig("Dev2", "AFS") With {.Port = "COM17", .ID = 1, .Name = "Slot2"}
+        Dim messages = Click("cmdAdd", "OK", Sub(f)
+                                                 Dim cmb = Ctl(Of ComboBox)(f, "cmbPort")
+                                                 cmb.SelectedIndex = cmb.Items.Add(port)
+                                                 Ctl(Of RadioButton)(f, "optAfs_Add").Checked = True
+                                                 Ctl(Of Button)(f, "btnSearch").PerformClick()
+                                                 Ctl(Of RadioButton)(f, "optModbus_Add").Checked = True
+                                                 Ctl(Of Button)(f, "btnSearch").PerformClick()
+                                                 For Each id In {"x", "1", "2"}
+                                                     Ctl(Of TextBox)(f, "txtID").Text = id
+                                                     Ctl(Of Button)(f, "btnSearch").PerformClick()
+                                                 Next
+                                                 Ctl(Of Button)(f, "btnSearch").PerformClick()
+                                             End Sub)
+        Assert.Equal({"This port is already in use in Modbus protocol.", "Valid ID numbers for Modbus protocol are 0 to 31.",
+                      "Duplicate ID numbers on a COM port are not allowed."}, messages.Take(3))
+        Assert.Equal("Controller 2M" & vbTab & port & vbTab & "MOD" & vbTab & "2" & vbTab & "Active" & vbTab, Rows(0))
+    End Sub
+
     <Fact>
     Public Sub RefreshAndSaveKeepTheConfiguredIdOfATcpController()
         AddTcp("TcpPelteVik")

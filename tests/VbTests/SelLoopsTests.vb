@@ -163,6 +163,29 @@ Public Class SelLoopsTests
         frm.Close()
     End Sub
 
+    ' On a machine with no OPC servers registered, the Loops and Assign Equipment windows still list the network's computers.
+    <Fact>
+    Public Sub WithoutLocalServersTheTreesListTheNetworkComputers()
+        Dim registry As String = "/tmp/bioreactor-opc/servers"
+        Directory.Move(registry, registry & ".away")
+        Try
+            Dim frm = StartMain(False)
+            Dim loops = OpenLoops(frm)
+            Dim computers = Function(f As Form) Find(Of TreeView)(f, "tvOPC").Nodes.Cast(Of TreeNode).Where(Function(n) n.Text = "Network Servers") _
+                                .SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Select(Function(n) n.Text).ToList()
+            Assert.Contains(Environment.MachineName, computers(loops))
+            Dim listed As IEnumerable(Of String) = Nothing
+            WithDialogs(Sub() Find(Of Button)(loops, "btnAsEq").PerformClick(), OnForm:=Sub(f)
+                                                                                           listed = computers(f)
+                                                                                           f.Close()
+                                                                                       End Sub)
+            Assert.Contains(Environment.MachineName, listed)
+            frm.Close()
+        Finally
+            Directory.Move(registry & ".away", registry)
+        End Try
+    End Sub
+
     ' A controller loop's Loops row, with its tag IDs, and its controller's Equipment row.
     Private Sub AssertNBSLoop(ByVal DBName As String, ByVal Ctrl As String, ByVal LoopName As String)
         Dim dtEq As New DataTable

@@ -312,6 +312,10 @@ Public Class SynopticViewTests
         Assert.Equal({"Line", "Line", "SynVessel", "SynVessel"}, Rows(frm).Select(Function(r) r.Element).OrderBy(Function(x) x).ToArray)
         Assert.Equal(4, Rows(frm).Select(Function(r) r.RecordID).Distinct.Count)
         Assert.Equal(2, Lines(frm).Count)
+        ' A record with a blank field (here the parameter) keeps the fields after it.
+        Clipboard.SetText("NBS Synoptic Form|#SynVessel|0||0.0|50|60|120|130|100|0|Black|#")
+        Click(frm, "btnPaste")
+        Assert.Equal(New Drawing.Rectangle(50, 60, 120, 130), Elements(frm).Last.Bounds)
     End Sub
 
     <Fact>
