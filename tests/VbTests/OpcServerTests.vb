@@ -160,25 +160,34 @@ Public Class OpcServerTests
     ''' </summary>
     <Fact>
     Public Sub AfsServerInUpdateMode2KeepsReadingTags()
-        Dim dir = CopyServer("NBSAFS", "5111", "5117", "AfsOPC.xml",
-                             Sub(x)
-                                 x.Element("SYSCONFIG").Add(New XElement("item", New XAttribute("key", "update"), New XAttribute("value", "2")))
-                                 x.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "maxdevices").@value = "1"
-                             End Sub)
+        Assert.True(CopiedServerTakesPHSetpoint("NBSAFS", "5111", "5117", "AfsOPC.xml",
+                                                Sub(x)
+                                                    x.Element("SYSCONFIG").Add(New XElement("item", New XAttribute("key", "update"), New XAttribute("value", "2")))
+                                                    x.Element("DEVICELIST").Elements.Single(Function(e) e.@key = "maxdevices").@value = "1"
+                                                End Sub, "AFS_1.pH.SP"))
+    End Sub
+
+    ''' <summary>
+    ''' Copies the server Kind with its configuration changed by Edit (CopyServer), waits until the
+    ''' pH setpoint Item reads good, and tells whether a new value written to it comes back from the
+    ''' controller.
+    ''' </summary>
+    Private Shared Function CopiedServerTakesPHSetpoint(ByVal Kind As String, ByVal OldPort As String, ByVal Port As String, ByVal XmlName As String, ByVal Edit As Action(Of XElement), ByVal Item As String) As Boolean
+        Dim dir = CopyServer(Kind, OldPort, Port, XmlName, Edit)
         Dim srv As New OpcServer
         Try
-            Assert.Equal(0, srv.Connect("QUAVOVEX.NBSAFS.VBTEST"))
+            Assert.Equal(0, srv.Connect("QUAVOVEX." & Kind & ".VBTEST"))
             Dim rc As Integer
             Dim grp = srv.AddGroup("test", True, 500, 1, rc)
-            Dim hs = AddItems(grp, {"AFS_1.pH.SP"})
+            Dim hs = AddItems(grp, {Item})
             Dim st = ReadUntil(grp, hs, Function(s) s(0).Quality = 192 AndAlso CSng(s(0).DataValue) > 0)
             Assert.Equal(CShort(192), st(0).Quality)
-            Assert.True(WriteReadsBack(grp, hs(0), If(CSng(st(0).DataValue) = 7.2F, 7.1F, 7.2F)))
+            Return WriteReadsBack(grp, hs(0), If(CSng(st(0).DataValue) = 7.2F, 7.1F, 7.2F))
         Finally
             srv.Disconnect()
-            RemoveServer(dir, "NBSAFS")
+            RemoveServer(dir, Kind)
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' A setpoint write to a BioFloPro controller that does not answer (ID 9) does not hold up the
@@ -216,20 +225,8 @@ Public Class OpcServerTests
     ''' </summary>
     <Fact>
     Public Sub BioFloProControllerOnTheSecondPortTakesTheSetpointOfItsSecondLoop()
-        Dim dir = CopyServer("BIOFLOPROAB", "5113", "5116", "BioFloProAB.xml",
-                             Sub(x) x.Element("Dev6").Elements.Single(Function(e) e.@key = "port").@value = "/tmp/bioreactor-controllers/rtu1")
-        Dim srv As New OpcServer
-        Try
-            Assert.Equal(0, srv.Connect("QUAVOVEX.BIOFLOPROAB.VBTEST"))
-            Dim rc As Integer
-            Dim grp = srv.AddGroup("test", True, 500, 1, rc)
-            Dim hs = AddItems(grp, {"BFP_2.pH.SP"})
-            Dim st = ReadUntil(grp, hs, Function(s) s(0).Quality = 192 AndAlso CSng(s(0).DataValue) > 0)
-            Assert.Equal(CShort(192), st(0).Quality)
-            Assert.True(WriteReadsBack(grp, hs(0), If(CSng(st(0).DataValue) = 7.2F, 7.1F, 7.2F)))
-        Finally
-            srv.Disconnect()
-            RemoveServer(dir, "BIOFLOPROAB")
-        End Try
+        Assert.True(CopiedServerTakesPHSetpoint("BIOFLOPROAB", "5113", "5116", "BioFloProAB.xml",
+                                                Sub(x) x.Element("Dev6").Elements.Single(Function(e) e.@key = "port").@value = "/tmp/bioreactor-controllers/rtu1",
+                                                "BFP_2.pH.SP"))
     End Sub
 End Class
